@@ -235,7 +235,7 @@ Public Class SPSClient
                     For i As Integer = 0 To b.Length - 1
                         b(i) = m_dc.getU8()
                     Next
-                    val.SetString(b)
+                    val.SetString(b, 0)
                     opcValue.Value = val.m_value
                 ElseIf adr.GetFormat() = DataValueV.Format.Bytes Then
                     Dim b(adr.GetLenght()) As Byte
@@ -493,7 +493,7 @@ Public Class SPSGruppe
     ''' <summary>
     ''' Must run before any AddItem, because AddItemIntern throws while m_Memory is Nothing.
     ''' </summary>
-    Public Overridable Function Init(ByVal Gruppenname As String, ByVal Formular As Form) As CMemory Implements IGruppe.Init
+    Public Overridable Function Init(ByVal Gruppenname As String, ByVal Formular As Form) As CMemory
         m_form = Formular
         m_Memory = New CMemory(m_SPSClient)
         m_SPSClient.AddMemory(m_Memory)
@@ -503,7 +503,7 @@ Public Class SPSGruppe
     ''' <summary>
     ''' Empties the group but leaves it registered with the client for polling.
     ''' </summary>
-    Public Sub RemoveItems() Implements IGruppe.RemoveItems
+    Public Sub RemoveItems()
         If Not m_Memory Is Nothing Then
             m_Memory.Clear()
         End If
@@ -513,7 +513,7 @@ Public Class SPSGruppe
     ''' Unregisters the group from polling before clearing it. Init must run again before the
     ''' group can be reused.
     ''' </summary>
-    Public Sub RemoveGroup() Implements IGruppe.RemoveGroup
+    Public Sub RemoveGroup()
         m_SPSClient.RemoveMemory(m_Memory)
         If Not m_Memory Is Nothing Then
             m_Memory.Clear()
@@ -522,7 +522,7 @@ Public Class SPSGruppe
     End Sub
 
     Public Overridable Function AddItemStandard(ByVal ItemID As String, _
-        ByVal format As DataValueV.Format, ByVal objReference As Object) As Object Implements IGruppe.AddItemStandard
+        ByVal format As DataValueV.Format, ByVal objReference As Object) As Object
 
         Return AddItemIntern(ItemID, format, objReference, AddressOf OnDataChange)
     End Function
