@@ -389,13 +389,13 @@ Public Class OPCUAClient
 
 #Region "Send Message"
     Public Sub SendMessage(ByVal strText As String)
-        SendMessage(strText, SPSVerbindung.TextMessageEventArgs.Messagetyp.Meldung)
+        SendMessage(strText, SPSVerbindung.TextMessageEventArgs.Messagetyp.Message)
     End Sub
     Public Sub SendWarning(ByVal strText As String)
-        SendMessage(strText, SPSVerbindung.TextMessageEventArgs.Messagetyp.Warnung)
+        SendMessage(strText, SPSVerbindung.TextMessageEventArgs.Messagetyp.Warning)
     End Sub
     Public Sub SendError(ByVal strText As String)
-        SendMessage(strText, SPSVerbindung.TextMessageEventArgs.Messagetyp.Fehler)
+        SendMessage(strText, SPSVerbindung.TextMessageEventArgs.Messagetyp.Error)
     End Sub
 
     Public Sub SendMessage(ByVal strText As String, ByVal typ As SPSVerbindung.TextMessageEventArgs.Messagetyp)
@@ -461,7 +461,7 @@ Public Class OPCUAGruppe
         End Try
         m_Subscipition = Nothing
     End Sub
-    Public Overridable Function AddItem(ByVal ItemID As String, ByVal objReference As Object) As Object Implements IGruppe.AddItem
+    Public Overridable Function AddItem(ByVal ItemID As String, ByVal objReference As Object) As Object
         ' By default, changes go to OnDataChange, which writes into the control passed as
         ' objReference.
         Return AddItem(ItemID, objReference, AddressOf OnDataChange)

@@ -1,0 +1,122 @@
+' Stand-in OPC UA server: answers the OPC UA SDK stand-in over TCP, one request a line
+' (HELLO name | PING | READ node | WRITE node value | BROWSE node -> OK [answer] | ERR text).
+' Nodes are named by string id; namespace 1 is "S7COM:".
+Public Class OpcServer
+    Public Shared ReadOnly Namespaces As String() = {"http://opcfoundation.org/UA/", "S7COM:"}
+
+    Private ReadOnly m_nodes As New Dictionary(Of String, Object)
+    Private ReadOnly m_listener As TcpListener
+
+    Public Sub New(ByVal port As Integer)
+        m_listener = New TcpListener(IPAddress.Loopback, port)
+    End Sub
+
+    Public ReadOnly Property Port As Integer
+        Get
+            Return CType(m_listener.LocalEndpoint, IPEndPoint).Port
+        End Get
+    End Property
+
+    Public Sub Start()
+        m_listener.Start()
+        Dim t As New Thread(AddressOf AcceptLoop)
+        t.IsBackground = True
+        t.Start()
+    End Sub
+
+    Public Sub [Stop]()
+        m_listener.Stop()
+    End Sub
+
+    Private Sub AcceptLoop()
+        Try
+            Do
+                Dim client As TcpClient = m_listener.AcceptTcpClient()
+                Dim t As New Thread(AddressOf Serve)
+                t.IsBackground = True
+                t.Start(client)
+            Loop
+        Catch ex As SocketException
+        Catch ex As ObjectDisposedException
+        Catch ex As InvalidOperationException
+        End Try
+    End Sub
+
+    Private Sub Serve(ByVal state As Object)
+        Dim client As TcpClient = CType(state, TcpClient)
+        Try
+            Dim reader As New StreamReader(client.GetStream())
+            Dim writer As New StreamWriter(client.GetStream())
+            writer.AutoFlush = True
+            Do
+                Dim line As String = reader.ReadLine()
+                If line Is Nothing Then Exit Do
+                Dim p As String() = line.Split(" "c)
+                Dim answer As String = "OK"
+                Select Case p(0)
+                    Case "READ"
+                        answer = If(p(1) = Opc.Ua.Variables.Server_NamespaceArray.ToString(), "OK " & Opc.Ua.Wire.Encode(Namespaces), ReadNode(p(1)))
+                    Case "WRITE"
+                        SetNode(p(1), Opc.Ua.Wire.Decode(p(2)))
+                    Case "BROWSE"
+                        answer = "OK " & String.Join(" ", Browse(p(1)))
+                End Select
+                writer.WriteLine(answer)
+            Loop
+        Catch ex As IOException
+        Catch ex As ObjectDisposedException
+        End Try
+        client.Close()
+    End Sub
+
+    Private Function ReadNode(ByVal node As String) As String
+        SyncLock m_nodes
+            If Not m_nodes.ContainsKey(node) Then Return "ERR BadNodeIdUnknown " & node
+            Return "OK " & Opc.Ua.Wire.Encode(m_nodes(node))
+        End SyncLock
+    End Function
+
+    ''' <summary>
+    ''' The children of a node: ids one level below it ("A" has "A.B"); the objects folder has the
+    ''' top level.
+    ''' </summary>
+    Private Function Browse(ByVal node As String) As IEnumerable(Of String)
+        Dim parent As Opc.Ua.NodeId = Opc.Ua.NodeId.Parse(node)
+        Dim prefix As String = If(TypeOf parent.Identifier Is String, CStr(parent.Identifier) & ".", "")
+        SyncLock m_nodes
+            Return m_nodes.Keys.Select(Function(k) Opc.Ua.NodeId.Parse(k)).
+                Where(Function(n) CStr(n.Identifier).StartsWith(prefix)).
+                Select(Function(n) New Opc.Ua.NodeId(prefix & CStr(n.Identifier).Substring(prefix.Length).Split("."c)(0), n.NamespaceIndex).ToString()).
+                Distinct().ToList()
+        End SyncLock
+    End Function
+
+    Public Sub SetNode(ByVal node As String, ByVal value As Object)
+        SyncLock m_nodes
+            m_nodes(node) = value
+        End SyncLock
+    End Sub
+
+    Public Function GetNode(ByVal node As String) As Object
+        SyncLock m_nodes
+            Return If(m_nodes.ContainsKey(node), m_nodes(node), Nothing)
+        End SyncLock
+    End Function
+
+    ''' <summary>
+    ''' Sets a node of namespace "S7COM:" from text: a whole number as Int32, a decimal one as
+    ''' Double, true/false as Boolean, anything else as String.
+    ''' </summary>
+    Public Sub SetValue(ByVal id As String, ByVal text As String)
+        Dim value As Object = text
+        Dim i As Integer, d As Double, b As Boolean
+        If Integer.TryParse(text, i) Then
+            value = i
+        ElseIf Double.TryParse(text, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, d) Then
+            value = d
+        ElseIf Boolean.TryParse(text, b) Then
+            value = b
+        End If
+        SetNode(New Opc.Ua.NodeId(id, 1US).ToString(), value)
+    End Sub
+End Class
