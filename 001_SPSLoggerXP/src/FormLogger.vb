@@ -554,7 +554,7 @@ Public Class FormLogger
 
     End Sub
 
-    Private Sub ADUpdateAsync_UpdateCompleted(sender As Object, e As ComponentModel.AsyncCompletedEventArgs) Handles ADUpdateAsync.UpdateCompleted
+    Private Sub ADUpdateAsync_UpdateCompleted(sender As Object, e As System.ComponentModel.AsyncCompletedEventArgs) Handles ADUpdateAsync.UpdateCompleted
         If e.Cancelled Then
             MessageBox.Show(
                 My.Resources.Der_Update_Vorgang_wurde_abgebrochen,

@@ -132,7 +132,7 @@ Public Class ServerThread
 
     Public Sub SendError(ByVal strText As String)
 
-        SendMessage(strText, TextMessageEventArgs.Messagetyp.Fehler)
+        SendMessage(strText, TextMessageEventArgs.Messagetyp.Error)
 
     End Sub
 
