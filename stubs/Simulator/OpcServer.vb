@@ -2,72 +2,26 @@
 ' (HELLO name | PING | READ node | WRITE node value | BROWSE node -> OK [answer] | ERR text).
 ' Nodes are named by string id; namespace 1 is "S7COM:".
 Public Class OpcServer
+    Inherits LineServer
     Public Shared ReadOnly Namespaces As String() = {"http://opcfoundation.org/UA/", "S7COM:"}
 
     Private ReadOnly m_nodes As New Dictionary(Of String, Object)
-    Private ReadOnly m_listener As TcpListener
 
     Public Sub New(ByVal port As Integer)
-        m_listener = New TcpListener(IPAddress.Loopback, port)
+        MyBase.New(port)
     End Sub
 
-    Public ReadOnly Property Port As Integer
-        Get
-            Return CType(m_listener.LocalEndpoint, IPEndPoint).Port
-        End Get
-    End Property
-
-    Public Sub Start()
-        m_listener.Start()
-        Dim t As New Thread(AddressOf AcceptLoop)
-        t.IsBackground = True
-        t.Start()
-    End Sub
-
-    Public Sub [Stop]()
-        m_listener.Stop()
-    End Sub
-
-    Private Sub AcceptLoop()
-        Try
-            Do
-                Dim client As TcpClient = m_listener.AcceptTcpClient()
-                Dim t As New Thread(AddressOf Serve)
-                t.IsBackground = True
-                t.Start(client)
-            Loop
-        Catch ex As SocketException
-        Catch ex As ObjectDisposedException
-        Catch ex As InvalidOperationException
-        End Try
-    End Sub
-
-    Private Sub Serve(ByVal state As Object)
-        Dim client As TcpClient = CType(state, TcpClient)
-        Try
-            Dim reader As New StreamReader(client.GetStream())
-            Dim writer As New StreamWriter(client.GetStream())
-            writer.AutoFlush = True
-            Do
-                Dim line As String = reader.ReadLine()
-                If line Is Nothing Then Exit Do
-                Dim p As String() = line.Split(" "c)
-                Dim answer As String = "OK"
-                Select Case p(0)
-                    Case "READ"
-                        answer = If(p(1) = Opc.Ua.Variables.Server_NamespaceArray.ToString(), "OK " & Opc.Ua.Wire.Encode(Namespaces), ReadNode(p(1)))
-                    Case "WRITE"
-                        SetNode(p(1), Opc.Ua.Wire.Decode(p(2)))
-                    Case "BROWSE"
-                        answer = "OK " & String.Join(" ", Browse(p(1)))
-                End Select
-                writer.WriteLine(answer)
-            Loop
-        Catch ex As IOException
-        Catch ex As ObjectDisposedException
-        End Try
-        client.Close()
-    End Sub
+    Protected Overrides Function Answer(ByVal p As String(), ByRef connected As Boolean) As String
+        Select Case p(0)
+            Case "READ"
+                Return If(p(1) = Opc.Ua.Variables.Server_NamespaceArray.ToString(), "OK " & Opc.Ua.Wire.Encode(Namespaces), ReadNode(p(1)))
+            Case "WRITE"
+                SetNode(p(1), Opc.Ua.Wire.Decode(p(2)))
+            Case "BROWSE"
+                Return "OK " & String.Join(" ", Browse(p(1)))
+        End Select
+        Return "OK"
+    End Function
 
     Private Function ReadNode(ByVal node As String) As String
         SyncLock m_nodes

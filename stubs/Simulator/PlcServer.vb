@@ -2,109 +2,41 @@
 ' (CONNECT rack slot | READ area db start len | WRITE area db start hexbytes -> OK [hex] | ERR code).
 ' It accepts a connection only for its configured rack and slot.
 Public Class PlcServer
+    Inherits LineServer
+
     Private Const SIZE As Integer = 65536
     Private Const ERR_REFUSED As Integer = -2
     Private Const ERR_RANGE As Integer = 5
     Private Const ERR_NOT_CONNECTED As Integer = -3
 
-    Private m_listener As TcpListener
-    Private ReadOnly m_clients As New List(Of TcpClient)
     Private ReadOnly m_memory As New Dictionary(Of String, Byte())
-    Private m_port As Integer
     Public ReadOnly Rack As Integer
     Public ReadOnly Slot As Integer
 
     Public Sub New(ByVal port As Integer, ByVal rack As Integer, ByVal slot As Integer)
-        m_port = port
+        MyBase.New(port)
         Me.Rack = rack
         Me.Slot = slot
     End Sub
 
-    ''' <summary>
-    ''' The port listened on (the one chosen by the system when 0 was given).
-    ''' </summary>
-    Public ReadOnly Property Port As Integer
-        Get
-            Return m_port
-        End Get
-    End Property
-
-    Public Sub Start()
-        m_listener = New TcpListener(IPAddress.Loopback, m_port)
-        m_listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
-        m_listener.Start()
-        m_port = CType(m_listener.LocalEndpoint, IPEndPoint).Port
-        Dim t As New Thread(AddressOf AcceptLoop)
-        t.IsBackground = True
-        t.Start(m_listener)
-    End Sub
-
-    ''' <summary>
-    ''' Stops listening and drops every connection, as a PLC that is switched off.
-    ''' </summary>
-    Public Sub [Stop]()
-        m_listener.Stop()
-        SyncLock m_clients
-            For Each c As TcpClient In m_clients
-                c.Close()
+    Protected Overrides Function Answer(ByVal p As String(), ByRef connected As Boolean) As String
+        If p(0) = "CONNECT" Then
+            connected = (CInt(p(1)) = Rack AndAlso CInt(p(2)) = Slot)
+            Return If(connected, "OK", "ERR " & ERR_REFUSED)
+        ElseIf Not connected Then
+            Return "ERR " & ERR_NOT_CONNECTED
+        ElseIf p(0) = "READ" Then
+            Dim data As Byte() = GetBytes(CInt(p(1)), CInt(p(2)), CInt(p(3)), CInt(p(4)))
+            Return If(data Is Nothing, "ERR " & ERR_RANGE, "OK " & BitConverter.ToString(data).Replace("-", ""))
+        ElseIf p(0) = "WRITE" Then
+            Dim data(p(4).Length \ 2 - 1) As Byte
+            For i As Integer = 0 To data.Length - 1
+                data(i) = Convert.ToByte(p(4).Substring(2 * i, 2), 16)
             Next
-            m_clients.Clear()
-        End SyncLock
-    End Sub
-
-    Private Sub AcceptLoop(ByVal listener As Object)
-        Try
-            Do
-                Dim client As TcpClient = CType(listener, TcpListener).AcceptTcpClient()
-                SyncLock m_clients
-                    m_clients.Add(client)
-                End SyncLock
-                Dim t As New Thread(AddressOf Serve)
-                t.IsBackground = True
-                t.Start(client)
-            Loop
-        Catch ex As SocketException
-        Catch ex As ObjectDisposedException
-        Catch ex As InvalidOperationException
-        End Try
-    End Sub
-
-    Private Sub Serve(ByVal state As Object)
-        Dim client As TcpClient = CType(state, TcpClient)
-        Dim connected As Boolean = False
-        Try
-            Dim reader As New StreamReader(client.GetStream())
-            Dim writer As New StreamWriter(client.GetStream())
-            writer.AutoFlush = True
-            Do
-                Dim line As String = reader.ReadLine()
-                If line Is Nothing Then Exit Do
-                Dim p As String() = line.Split(" "c)
-                Dim answer As String
-                If p(0) = "CONNECT" Then
-                    connected = (CInt(p(1)) = Rack AndAlso CInt(p(2)) = Slot)
-                    answer = If(connected, "OK", "ERR " & ERR_REFUSED)
-                ElseIf Not connected Then
-                    answer = "ERR " & ERR_NOT_CONNECTED
-                ElseIf p(0) = "READ" Then
-                    Dim data As Byte() = GetBytes(CInt(p(1)), CInt(p(2)), CInt(p(3)), CInt(p(4)))
-                    answer = If(data Is Nothing, "ERR " & ERR_RANGE, "OK " & BitConverter.ToString(data).Replace("-", ""))
-                ElseIf p(0) = "WRITE" Then
-                    Dim data(p(4).Length \ 2 - 1) As Byte
-                    For i As Integer = 0 To data.Length - 1
-                        data(i) = Convert.ToByte(p(4).Substring(2 * i, 2), 16)
-                    Next
-                    answer = If(SetBytes(CInt(p(1)), CInt(p(2)), CInt(p(3)), data), "OK", "ERR " & ERR_RANGE)
-                Else
-                    answer = "ERR " & ERR_RANGE
-                End If
-                writer.WriteLine(answer)
-            Loop
-        Catch ex As IOException
-        Catch ex As ObjectDisposedException
-        End Try
-        client.Close()
-    End Sub
+            Return If(SetBytes(CInt(p(1)), CInt(p(2)), CInt(p(3)), data), "OK", "ERR " & ERR_RANGE)
+        End If
+        Return "ERR " & ERR_RANGE
+    End Function
 
     Private Function Memory(ByVal area As Integer, ByVal db As Integer) As Byte()
         Dim key As String = area & ":" & If(area = libnodave.daveDB, db, 0)
