@@ -1695,11 +1695,11 @@ Public Class FormLogger
     Private m_tokenSource As CancellationTokenSource
 
     ''' <summary>
-    ''' Listens on all local interfaces on port 9977. It returns False while m_Server is still
+    ''' Listens on all local interfaces on the port m_parameter.ServerPort. It returns False while m_Server is still
     ''' assigned or when the listener cannot start.
     ''' </summary>
     Private Function StartServer() As Boolean
-        Dim intPort As Integer = 9977
+        Dim intPort As Integer = m_parameter.ServerPort
 
         If m_Server IsNot Nothing Then
             Return False
