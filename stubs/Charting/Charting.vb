@@ -197,9 +197,23 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         Public ReadOnly Property Series As New Collections.ObjectModel.Collection(Of Series)
         Public ReadOnly Property Annotations As New Collections.ObjectModel.Collection(Of TextAnnotation)
 
+        ''' <summary>
+        ''' The chart redraws itself after the code changes points, axes or annotations.
+        ''' </summary>
+        Private WithEvents m_redraw As New Timer With {.Interval = 250, .Enabled = True}
+
         Public Sub New()
             DoubleBuffered = True
             BackColor = Color.White
+        End Sub
+
+        Private Sub Redraw(ByVal sender As Object, ByVal e As EventArgs) Handles m_redraw.Tick
+            Invalidate()
+        End Sub
+
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing Then m_redraw.Dispose()
+            MyBase.Dispose(disposing)
         End Sub
 
         Public Sub BeginInit() Implements Global.System.ComponentModel.ISupportInitialize.BeginInit

@@ -1,0 +1,77 @@
+Imports SPSLoggerXP
+
+Public Class RecordingTests
+    Implements IDisposable
+
+    Private ReadOnly m_plc As New Simulator.PlcServer(0, 0, 2)
+
+    Public Sub New()
+        m_plc.Start()
+        ClearRows()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_plc.Stop()
+    End Sub
+
+    ''' <summary>
+    ''' The main window with the stand-in PLC's settings and one line on MB0.
+    ''' </summary>
+    Private Function ShowLoggerForPlc(Optional ByVal reconnect As Boolean = False) As FormLogger
+        Dim form = ShowLogger()
+        With form.GetParameter()
+            .PLC_Protocol = libnodave.daveProtoISOTCP : .PLC_IPAdresse = "127.0.0.1" : .PLC_Port = m_plc.Port
+            .PLC_Rack = 0 : .PLC_Slot = 2 : .PLC_Intervall = 20 : .Reconnect = reconnect
+        End With
+        CallPrivate(form, "KonfigurationVerteilen")
+        form.m_Logs.Add(New Logzeile(1, "MB0", "Zaehler", "", 0) With {.Format = DataValueV.Format.Byte})
+        CallPrivate(form, "Build")
+        Return form
+    End Function
+
+    <Fact>
+    Public Sub StartRecordsTheValuesSetInThePlc()
+        Dim form = ShowLoggerForPlc()
+        Try
+            form.btStart.PerformClick()
+            Assert.True(CBool(PrivateField(form, "m_bAufzeichnen")))
+            m_plc.SetValue("MB0", 42)
+            Assert.True(WaitFor(Function() Rows().Any(Function(r) r.Adresse = "MB0" AndAlso r.Wert.Equals(42.0F))))
+            form.btStopp.PerformClick()
+            Assert.False(CBool(PrivateField(form, "m_bAufzeichnen")))
+            Assert.False(Rows().Last().Wert.HasValue)
+        Finally
+            form.VisMaster.AnlageEinAus(False)
+            CloseLogger(form)
+        End Try
+    End Sub
+
+    Private Shared Function Messages(ByVal form As FormLogger) As String
+        Return String.Join(vbLf, form.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
+    End Function
+
+    <Fact>
+    Public Sub AnInterruptionIsReportedAndReconnectRecordsOn()
+        Dim form = ShowLoggerForPlc(reconnect:=True)
+        Try
+            form.btStart.PerformClick()
+            m_plc.Stop()
+            Assert.True(WaitFor(Function() Messages(form).Contains(SPSLoggerXP.My.Resources.Verbindung_unterbrochen)))
+            Assert.True(WaitFor(Function() Not CBool(PrivateField(form, "m_bAufzeichnen"))))
+            Assert.False(form.VisMaster.IsAnlageEin())
+            Assert.True(WaitFor(Function() Not CBool(PrivateField(form.VisMaster, "m_bVerbindungAbbauen"))))
+
+            ' The PLC is back; the reconnect timer's tick (after its 20 s) connects again.
+            m_plc.Start()
+            Assert.True(CType(PrivateField(form.VisMaster, "_TimerNeustart"), Timer).Enabled)
+            CallPrivate(form.VisMaster, "Reconnect", Nothing, EventArgs.Empty)
+            Assert.True(form.VisMaster.IsAnlageEin())
+            Assert.True(CBool(PrivateField(form, "m_bAufzeichnen")))
+            m_plc.SetValue("MB0", 7)
+            Assert.True(WaitFor(Function() Rows().Any(Function(r) r.Wert.Equals(7.0F))))
+        Finally
+            form.VisMaster.AnlageEinAus(False)
+            CloseLogger(form)
+        End Try
+    End Sub
+End Class
