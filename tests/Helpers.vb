@@ -75,16 +75,17 @@ Module Helpers
     End Sub
 
     ''' <summary>
-    ''' Runs the action and answers each modal window it opens (message box, dialog) with result;
-    ''' returns their titles in order.
+    ''' Runs the action and answers each modal window it opens (message box, dialog) with result,
+    ''' after handing it to edit when given; returns their titles in order.
     ''' </summary>
-    Function Answering(ByVal result As DialogResult, ByVal action As Action) As List(Of String)
+    Function Answering(ByVal result As DialogResult, ByVal action As Action, Optional ByVal edit As Action(Of Form) = Nothing) As List(Of String)
         Dim titles As New List(Of String)
         Using timer As New Timer With {.Interval = 20}
             AddHandler timer.Tick, Sub()
                                        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                            If f.Modal AndAlso f.Visible Then
                                                titles.Add(f.Text)
+                                               If edit IsNot Nothing Then edit(f)
                                                f.DialogResult = result
                                            End If
                                        Next

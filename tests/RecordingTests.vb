@@ -74,4 +74,34 @@ Public Class RecordingTests
             CloseLogger(form)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ATriggerWindowKeepsItsRowsAndDeletesThoseBeforeIt()
+        Dim form = ShowLoggerForPlc()
+        Try
+            With form.m_Logs(0).Trigger
+                .EinAktiv = True : .EinVergleich = Trigger.Vergleich.Groesser : .EinVergleichswert = 10
+                .AusAktiv = True : .AusVergleich = Trigger.Vergleich.Kleiner : .AusVergleichswert = 5
+            End With
+            form.btStartTrigger.PerformClick()
+            Assert.True(CBool(PrivateField(form, "m_bTriggerAngewaehlt")))
+            For Each value As Integer In {3, 20, 15, 2}
+                m_plc.SetValue("MB0", value)
+                Assert.True(WaitFor(Function() Rows().Any(Function(r) r.Wert.Equals(CSng(value)))))
+                If value = 3 Then Assert.False(CBool(PrivateField(form, "m_bTriggerAktiv")))
+                If value = 15 Then Assert.True(CBool(PrivateField(form, "m_bTriggerAktiv")))
+            Next
+            Assert.False(CBool(PrivateField(form, "m_bTriggerAktiv")))
+            form.btStopp.PerformClick()
+            Assert.False(CBool(PrivateField(form, "m_bTriggerAngewaehlt")))
+        Finally
+            form.VisMaster.AnlageEinAus(False)
+            CloseLogger(form)
+        End Try
+        Dim values = Rows().Select(Function(r) r.Wert).ToList()
+        Assert.DoesNotContain(CType(3.0F, Single?), values)
+        Assert.Contains(CType(20.0F, Single?), values)
+        Assert.Contains(CType(15.0F, Single?), values)
+        Assert.Contains(Nothing, values)
+    End Sub
 End Class
