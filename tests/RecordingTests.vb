@@ -101,7 +101,9 @@ Public Class RecordingTests
         Dim values = Rows().Select(Function(r) r.Wert).ToList()
         Assert.DoesNotContain(CType(3.0F, Single?), values)
         Assert.Contains(CType(20.0F, Single?), values)
-        Assert.Contains(CType(15.0F, Single?), values)
+        ' 15 also meets the start condition inside the open window: it is recorded once and does
+        ' not open the window anew (which would copy it to a new window start).
+        Assert.Single(values.Where(Function(v) v.Equals(15.0F)))
         Assert.Contains(Nothing, values)
     End Sub
 End Class

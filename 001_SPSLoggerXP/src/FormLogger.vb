@@ -1619,6 +1619,8 @@ Public Class FormLogger
             m_timerTriggerEnd.Enabled = False
             Return
         End If
+        ' A running window keeps its start; a further start value only records inside it.
+        If m_bTriggerAktiv Then Return
 
         ' The window starts the pre-run time before now, but never before the end of the previous
         ' window. Example: pre-run 10 s, start at 12:00:30, previous end 12:00:25 gives a window
