@@ -17,11 +17,12 @@ Public Class RecordingTests
     ''' <summary>
     ''' The main window with the stand-in PLC's settings and one line on MB0.
     ''' </summary>
-    Private Function ShowLoggerForPlc(Optional ByVal reconnect As Boolean = False) As FormLogger
+    Private Function ShowLoggerForPlc(Optional ByVal reconnect As Boolean = False, Optional ByVal livebit As Boolean = False) As FormLogger
         Dim form = ShowLogger()
         With form.GetParameter()
             .PLC_Protocol = libnodave.daveProtoISOTCP : .PLC_IPAdresse = "127.0.0.1" : .PLC_Port = m_plc.Port
             .PLC_Rack = 0 : .PLC_Slot = 2 : .PLC_Intervall = 20 : .Reconnect = reconnect
+            .LivebitOn = livebit : .LivebitAdress = "M4.7" : .PLC_Timeout = 2000
         End With
         CallPrivate(form, "KonfigurationVerteilen")
         form.m_Logs.Add(New Logzeile(1, "MB0", "Zaehler", "", 0) With {.Format = DataValueV.Format.Byte})
@@ -105,5 +106,22 @@ Public Class RecordingTests
         ' not open the window anew (which would copy it to a new window start).
         Assert.Single(values.Where(Function(v) v.Equals(15.0F)))
         Assert.Contains(Nothing, values)
+    End Sub
+
+    <Fact>
+    Public Sub TheLivebitShowsOnTheStatusStripAndItsSilenceEndsTheConnection()
+        Dim form = ShowLoggerForPlc(livebit:=True)
+        Try
+            form.VisMaster.ButtonEinAus.PerformClick()
+            Assert.True(form.VisMaster.IsAnlageEin())
+            m_plc.SetValue("M4.7", 1)
+            Assert.True(WaitFor(Function() form.VisMaster.btLivebit.Text <> "0"))
+            ' No further change within the timeout (2000 ms at 20 ms per poll): interrupted.
+            Assert.True(WaitFor(Function() Messages(form).Contains(SPSLoggerXP.My.Resources.Verbindung_unterbrochen_Kein_Lebensbit_empfangen)))
+            Assert.True(WaitFor(Function() Not form.VisMaster.IsAnlageEin()))
+        Finally
+            form.VisMaster.AnlageEinAus(False)
+            CloseLogger(form)
+        End Try
     End Sub
 End Class

@@ -1697,8 +1697,8 @@ Public Class FormLogger
     Private m_tokenSource As CancellationTokenSource
 
     ''' <summary>
-    ''' Listens on all local interfaces on the port m_parameter.ServerPort. It returns False while m_Server is still
-    ''' assigned or when the listener cannot start.
+    ''' Listens on all local interfaces on the port m_parameter.ServerPort. It returns False while
+    ''' m_Server is still assigned or when the listener cannot start.
     ''' </summary>
     Private Function StartServer() As Boolean
         Dim intPort As Integer = m_parameter.ServerPort
