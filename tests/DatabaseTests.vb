@@ -9,7 +9,7 @@ Public Class DatabaseTests
         ClearRows()
         AddRows(Row("DB1.DBW0", t0, 1.5F), Row("DB1.DBW0", t0.AddMilliseconds(7), Nothing), Row("M4.7", t0.AddSeconds(1), -2.25F))
         Dim before = Rows()
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "export-" & Guid.NewGuid().ToString("N") & ".xml")
+        Dim file As String = TempFile("export-", ".xml")
         Dim form = ShowLogger()
         Try
             Assert.True(CBool(CallPrivate(form, "SerializeXML_DB", file, 1)))
@@ -21,8 +21,8 @@ Public Class DatabaseTests
             IO.File.Delete(file)
         End Try
         Dim after = Rows()
-        Assert.Equal(before.Select(Function(r) r.Adresse & "|" & r.Datum.ToString("o") & "|" & If(r.Wert.HasValue, r.Wert.Value.ToString(), "NULL")),
-                     after.Select(Function(r) r.Adresse & "|" & r.Datum.ToString("o") & "|" & If(r.Wert.HasValue, r.Wert.Value.ToString(), "NULL")))
+        Dim text = Function(r As T_Logger) r.Adresse & "|" & r.Datum.ToString("o") & "|" & If(r.Wert.HasValue, r.Wert.Value.ToString(), "NULL")
+        Assert.Equal(before.Select(text), after.Select(text))
     End Sub
 
     <Fact>

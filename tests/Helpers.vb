@@ -97,6 +97,13 @@ Module Helpers
     End Function
 
     ''' <summary>
+    ''' A new file name in the temporary folder.
+    ''' </summary>
+    Function TempFile(ByVal prefix As String, ByVal extension As String) As String
+        Return IO.Path.Combine(IO.Path.GetTempPath(), prefix & Guid.NewGuid().ToString("N") & extension)
+    End Function
+
+    ''' <summary>
     ''' The recorded rows, oldest first; ClearRows empties the table.
     ''' </summary>
     Function Rows() As List(Of T_Logger)

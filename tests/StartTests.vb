@@ -2,10 +2,6 @@ Imports SPSLoggerXP
 
 Public Class StartTests
 
-    Private Shared Function TempFile(ByVal prefix As String) As String
-        Return IO.Path.Combine(IO.Path.GetTempPath(), prefix & Guid.NewGuid().ToString("N") & ".spslogxml")
-    End Function
-
     Private Shared Function LinesXml(ByVal form As FormLogger) As String
         Dim parent As New Xml.Linq.XElement("Lines")
         For Each line As Logzeile In form.m_Logs
@@ -16,7 +12,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub TheFileGivenAtTheStartLoadsEveryValueAndLine()
-        Dim file As String = TempFile("start-")
+        Dim file As String = TempFile("start-", ".spslogxml")
         Dim values As New Dictionary(Of String, Object) From {
             {"Firma", "Musterfirma"}, {"Key", "abc"}, {"PLC_Protocol", -1}, {"PLC_IPAdresse", "127.0.0.2"}, {"PLC_Port", 1102},
             {"PLC_MpiPC", 1}, {"PLC_MpiPLC", 3}, {"PLC_MpiSpeed", 2}, {"PLC_Rack", 1}, {"PLC_Slot", 3}, {"PLC_Timeout", 4000},

@@ -53,14 +53,15 @@ Public Class DialogLogger
             Dim dlg As New myColorDialog With {.Color = log.Farbe}
             If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 log.Farbe = dlg.Color
+                dgvLogs.InvalidateRow(e.RowIndex)
             End If
         ElseIf e.ColumnIndex = colTrigger.Index Then
             Dim dlg As New DialogTrigger(log.Trigger)
             If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 log.Trigger = dlg.m_trigger
+                dgvLogs.InvalidateRow(e.RowIndex)
             End If
         End If
-        dgvLogs.InvalidateRow(e.RowIndex)
     End Sub
 
     Private Sub OK_Button_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OK_Button.Click
