@@ -38,6 +38,8 @@ Public Class AddressTests
         Assert.Equal("DB5,STRING10.12", v.GetAdressOPC())
         Assert.True(v.SetValueOPC("DB5,B0,4", DataValueV.Format.Bytes))
         Assert.Equal(4, v.GetLenght())
+        Assert.True(v.SetValueOPC("DB5,B3,2", DataValueV.Format.Bytes), v.GetLastError())
+        Assert.Equal("DB5,B3,2", v.GetAdressOPC())
         Assert.True(v.SetValueOPC("DB5,X0.1", DataValueV.Format.Int))
         Assert.Equal(DataValueV.Format.Bit, v.GetFormat())
         Assert.Equal("DB5,B0", v.GetAdressOPCByteFromBit())
@@ -54,6 +56,7 @@ Public Class AddressTests
     <InlineData("DB5,B0", DataValueV.Format.String, "Keine_Bezeichnung_STRING_in_Adresse")>
     <InlineData("DB5,B0,4", DataValueV.Format.Int, "Format_nicht_als_Bytes_angegeben")>
     <InlineData("DB5,B0", DataValueV.Format.Bytes, "Keine_Bezeichnung_size_in_Adresse")>
+    <InlineData("DB5,B0,x", DataValueV.Format.Bytes, "Keine_Bezeichnung_size_in_Adresse")>
     <InlineData("DB5.DBW4", DataValueV.Format.Int, "Typ_der_Adresse_ist_ungueltig")>
     Public Sub OpcSyntaxErrorsNameTheFault(ByVal adresse As String, ByVal format As DataValueV.Format, ByVal text As String)
         Dim v As New CValueSPS

@@ -60,9 +60,22 @@ Public Class PlcConnectionTests
             Assert.Equal(New Byte() {&HFE, &HD4}, m_plc.GetBytes(libnodave.daveDB, 1, 2, 2))
             Assert.Equal(CShort(-300), gruppe.ReadValue("DB1,W2", DataValueV.Format.Int16).Value)
             Assert.Equal(New Byte() {&HFE, &HD4}, gruppe.ReadManyValue("DB1,B2,2", DataValueV.Format.Bytes))
+            Assert.Equal(New Byte() {&HFE, &HD4}, gruppe.ReadValue("DB1,B2,2", DataValueV.Format.Bytes).Value)
+
+            Dim closed As Boolean = False
+            client.Disconnect(Sub() closed = True)
+            Assert.True(WaitFor(Function() closed))
+            Assert.Null(gruppe.ReadValue("DB1,W2", DataValueV.Format.Int16))
         End Using
-        Dim closed As Boolean = False
-        client.Disconnect(Sub() closed = True)
-        Assert.True(WaitFor(Function() closed))
+    End Sub
+
+    <Fact>
+    Public Sub OkKeepsTheSimulatedProtocolThatTheListDoesNotOffer()
+        Using dlg As DialogEinstellungenSPS = PlcSettings(m_plc.Port, 2)
+            dlg.p_nSPSProtokoll = DialogEinstellungenSPS.SIMULIERT
+            dlg.Show()
+            CType(dlg.Controls.Find("bOK", True)(0), Button).PerformClick()
+            Assert.Equal(DialogEinstellungenSPS.SIMULIERT, dlg.p_nSPSProtokoll)
+        End Using
     End Sub
 End Class

@@ -36,22 +36,22 @@ Public Class CMemory
         ' part. Example: a part at byte 10 with length 4 and a word at byte 14 give growth 2.
         Dim [of] As CMemoryPart = Nothing
         Dim erg As Integer = -1
-        For Each mp As CMemoryPart In m_memoryList
-            Dim rg As Integer = mp.CheckNewValue(adress)
-            ' The address is accepted when it fits and either grows the part less than the
-            ' best so far or no part has been found yet.
-            If rg <> -1 And (rg < erg Or erg = -1) Then
-                erg = rg
-                [of] = mp
-            End If
-            ' Growth 0 means the address already lies inside this part, so no other part can
-            ' do better.
-            If erg = 0 Then Exit For 'schnellere Abarbeitung möglich
-        Next
-
-        ' The lock covers creating or growing the part, which changes its byte and listener
-        ' lists.
+        ' The lock covers the search and creating or growing the part, which changes its byte
+        ' and listener lists.
         SyncLock m_SyncLock
+            For Each mp As CMemoryPart In m_memoryList
+                Dim rg As Integer = mp.CheckNewValue(adress)
+                ' The address is accepted when it fits and either grows the part less than the
+                ' best so far or no part has been found yet.
+                If rg <> -1 And (rg < erg Or erg = -1) Then
+                    erg = rg
+                    [of] = mp
+                End If
+                ' Growth 0 means the address already lies inside this part, so no other part can
+                ' do better.
+                If erg = 0 Then Exit For 'schnellere Abarbeitung möglich
+            Next
+
             If erg = -1 Or erg > MAXEMPTY Then
                 'neues Memory Part erstellen
                 Dim pa As New CMemoryPart(adress, m_client)

@@ -205,9 +205,13 @@ Public Class CValueSPS
         'Has Size?
         i = adresse.IndexOf(",")
         ' The count multiplies the element size. Example: size 8 with count 4 gives 32 bits,
-        ' so GetLenght is 4. A non-numeric count throws InvalidCastException on conversion.
+        ' so GetLenght is 4. A missing or non-numeric count is an error.
+        Dim Size As Integer = 1
         If i > 1 And format = DataValueV.Format.Bytes Then
-            Dim Size As Integer = adresse.Substring(i + 1)
+            If Integer.TryParse(adresse.Substring(i + 1), Size) = False Then
+                m_error = My.Resources.Keine_Bezeichnung_size_in_Adresse
+                Return False
+            End If
             m_Size = Size * m_Size
             adresse = adresse.Substring(0, i)
         ElseIf i > 1 And format <> DataValueV.Format.Bytes Then
@@ -268,7 +272,8 @@ Public Class CValueSPS
             Return False
         End If
 
-        If m_Size >= 16 And m_Byte Mod 2 <> 0 Then
+        ' The even-byte rule looks at one element, not at the whole array.
+        If m_Size / Size >= 16 And m_Byte Mod 2 <> 0 Then
             m_error = My.Resources.Gerade_Byteadresse_erforderlich
             Return False
         End If
@@ -310,6 +315,8 @@ Public Class CValueSPS
         If m_area.IsDB Then adresse += m_DB & ","
         If m_Format = DataValueV.Format.String Then
             adresse += "STRING" & m_Byte & "." & m_Size / 8
+        ElseIf m_Format = DataValueV.Format.Bytes Then
+            adresse += "B" & m_Byte & "," & m_Size / 8
         ElseIf m_Size = 1 Then
             If m_area.IsDB Then adresse += "X"
             adresse += m_Byte & "." & m_Bit

@@ -186,9 +186,9 @@ Public Class DialogEinstellungenSPS
 #Region "Werte einlesen"
 
     Private Sub ReadValues()
-        ' A selection is required. With SelectedIndex -1, Items(-1) throws. WriteValues only
-        ' selects an entry whose ItemData equals the stored value.
-        p_nSPSProtokoll = CInt(ComboBoxProtokoll.Items(ComboBoxProtokoll.SelectedIndex).ItemData)
+        ' WriteValues only selects an entry whose ItemData equals the stored value. A stored
+        ' value with no entry, such as SIMULIERT, stays as it is.
+        If ComboBoxProtokoll.SelectedIndex <> -1 Then p_nSPSProtokoll = CInt(ComboBoxProtokoll.Items(ComboBoxProtokoll.SelectedIndex).ItemData)
         p_nMpiSpeed = CInt(ComboBoxMpiSpeed.Items(ComboBoxMpiSpeed.SelectedIndex).ItemData)
         p_strSPSIpAdress = TextBoxIpAdress.Text.Trim
         ' Empty or non-numeric text becomes 0. For the SPS MPI address, 0 means "not given" to the
@@ -625,8 +625,8 @@ Public Class DialogEinstellungenSPS
         End Try
         If tcp.Connected Then
             IsOpen = True
-            tcp.Close()
         End If
+        tcp.Close()
         Return IsOpen
     End Function
 

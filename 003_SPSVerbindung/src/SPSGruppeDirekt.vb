@@ -32,14 +32,16 @@ Public Class SPSGruppeDirekt
             error_ = m_SPSClient.ReadBytes(SPSValue, result)
             If error_ <> 0 Then
                 m_SPSClient.SendError("Error SPSGruppeDirekt ReadValue on Object " & SPSValue.ToString & ": " & daveStrerror(error_))
+                result = Nothing
             End If
         Catch ex As Exception
             ' Exceptions are reported, not rethrown, so callers never see them.
             m_SPSClient.SendError("Error SPSGruppeDirekt ReadValue on Object " & SPSValue.ToString & ": " & ex.Message)
+            result = Nothing
         End Try
 
-        ' The result is returned whether or not the read failed, and failures show only through
-        ' SendError.
+        ' A failed read is reported through SendError and returns Nothing, as the OPC group's
+        ' ReadValue does.
         Return result
     End Function
 

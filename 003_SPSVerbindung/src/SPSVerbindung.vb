@@ -140,8 +140,12 @@ Public Class SPSClient
         Dim wurdeAbgebrochen As Integer = 0
         m_bAbbrechen = False
         Do
-
-            For Each obj As CMemory In m_listMemory
+            ' A copy taken under the lock, so Init or RemoveGroup may change the list meanwhile.
+            Dim memories As CMemory()
+            SyncLock m_listMemory
+                memories = m_listMemory.ToArray()
+            End SyncLock
+            For Each obj As CMemory In memories
                 If m_bAbbrechen = False AndAlso obj.Update() Then
                     If m_bAbbrechen = False Then
                         wurdeAbgebrochen += 1
@@ -186,10 +190,14 @@ Public Class SPSClient
     End Sub
 
     Public Sub AddMemory(ByVal memory As CMemory)
-        m_listMemory.Add(memory)
+        SyncLock m_listMemory
+            m_listMemory.Add(memory)
+        End SyncLock
     End Sub
     Public Sub RemoveMemory(ByVal memory As CMemory)
-        m_listMemory.Remove(memory)
+        SyncLock m_listMemory
+            m_listMemory.Remove(memory)
+        End SyncLock
     End Sub
 
     Public Function GetConnection() As libnodave.daveConnection
@@ -231,14 +239,14 @@ Public Class SPSClient
                 ElseIf adr.GetFormat() = DataValueV.Format.f Then
                     opcValue.Value = m_dc.getFloat()
                 ElseIf adr.GetFormat() = DataValueV.Format.ST Then
-                    Dim b(adr.GetLenght()) As Byte
+                    Dim b(adr.GetLenght() - 1) As Byte
                     For i As Integer = 0 To b.Length - 1
                         b(i) = m_dc.getU8()
                     Next
                     val.SetString(b, 0)
                     opcValue.Value = val.m_value
                 ElseIf adr.GetFormat() = DataValueV.Format.Bytes Then
-                    Dim b(adr.GetLenght()) As Byte
+                    Dim b(adr.GetLenght() - 1) As Byte
                     For i As Integer = 0 To b.Length - 1
                         b(i) = m_dc.getU8()
                     Next
