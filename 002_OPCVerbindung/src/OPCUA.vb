@@ -301,7 +301,8 @@ Public Class OPCUAClient
             subscription.Create()
 
             'Event
-            ' add the notification callback.
+            ' add the notification callback, once for all groups of this client.
+            RemoveHandler m_Session.Notification, AddressOf Session_Notification
             AddHandler m_Session.Notification, AddressOf Session_Notification
 
             Groupe.Session = m_Session
@@ -370,8 +371,10 @@ Public Class OPCUAClient
     Private Sub Session_Notification(ByVal session As Opc.Ua.Client.Session, ByVal e As NotificationEventArgs)
         Dim notificationMessage As Opc.Ua.NotificationMessage = e.NotificationMessage
 
-        ' Keep-alive messages carry no notification data and are skipped.
+        ' Keep-alive messages carry no notification data and are skipped, as are the
+        ' subscriptions of OPCUAGruppe on the same session.
         If (notificationMessage.NotificationData.Count = 0) Then Return
+        If Not OPCGroupList.Exists(Function(g) g.innerSubscription Is e.Subscription) Then Return
 
         For Each notification As Opc.Ua.MonitoredItemNotification In notificationMessage.GetDataChanges(False)
             Dim item As Opc.Ua.Client.MonitoredItem = e.Subscription.FindItemByClientHandle(notification.ClientHandle)
@@ -459,6 +462,7 @@ Public Class OPCUAGruppe
         Catch ex As Exception
             Throw ex
         End Try
+        RemoveHandler m_OPCUAClient.Session.Notification, AddressOf Session_Notification
         m_Subscipition = Nothing
     End Sub
     Public Overridable Function AddItem(ByVal ItemID As String, ByVal objReference As Object) As Object
@@ -493,7 +497,6 @@ Public Class OPCUAGruppe
         If monitoredItemServerHandle Is Nothing Then
             Throw New ApplicationException("OPC group not initialized")
         End If
-        m_Subscipition.RemoveMonitoredItem(monitoredItemServerHandle)
         Try
             m_Subscipition.RemoveMonitoredItem(monitoredItemServerHandle)
         Catch ex As Exception
@@ -578,6 +581,8 @@ Public Class OPCUAGruppe
         Dim notificationMessage As Opc.Ua.NotificationMessage = e.NotificationMessage
 
         If (notificationMessage.NotificationData.Count = 0) Then Return
+        ' Every group on the session gets every notification; only its own subscription counts.
+        If m_Subscipition Is Nothing OrElse e.Subscription IsNot m_Subscipition.innerSubscription Then Return
 
         For Each notification As Opc.Ua.MonitoredItemNotification In notificationMessage.GetDataChanges(False)
             Dim item As Opc.Ua.Client.MonitoredItem = e.Subscription.FindItemByClientHandle(notification.ClientHandle)

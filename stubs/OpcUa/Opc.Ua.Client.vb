@@ -69,7 +69,7 @@ Namespace Opc.Ua.Client
 
         Public Sub RemoveItem(ByVal item As MonitoredItem)
             SyncLock m_items
-                m_items.Remove(item)
+                If Not m_items.Remove(item) Then Throw New ArgumentException("monitored item is not in this subscription")
             End SyncLock
         End Sub
 
