@@ -33,11 +33,18 @@ Public Class RecordingTests
     <Fact>
     Public Sub StartRecordsTheValuesSetInThePlc()
         Dim form = ShowLoggerForPlc()
+        Dim temperatur As New Logzeile(2, "MD4", "Temperatur", "", 0) With {.Format = DataValueV.Format.Single, .Kommastelle = 1}
+        form.m_Logs.Add(temperatur)
+        CallPrivate(form, "Build")
         Try
             form.btStart.PerformClick()
             Assert.True(CBool(PrivateField(form, "m_bAufzeichnen")))
             m_plc.SetValue("MB0", 42)
             Assert.True(WaitFor(Function() Rows().Any(Function(r) r.Adresse = "MB0" AndAlso r.Wert.Equals(42.0F))))
+            ' A float line with decimal places draws the value that it records.
+            m_plc.SetValue("MD4", "23.5")
+            Assert.True(WaitFor(Function() Rows().Any(Function(r) r.Adresse = "MD4" AndAlso r.Wert.Equals(23.5F))))
+            Assert.True(WaitFor(Function() CType(PrivateField(temperatur, "m_Serie1"), DataVisualization.Charting.Series).Points.Any(Function(p) p.YValues(0) = 23.5)))
             form.btStopp.PerformClick()
             Assert.False(CBool(PrivateField(form, "m_bAufzeichnen")))
             Assert.False(Rows().Last().Wert.HasValue)

@@ -67,6 +67,29 @@ Public Class ServerTests
     End Sub
 
     <Fact>
+    Public Sub ANewPortInTheServerSettingsMovesTheRunningServer()
+        Dim form = ShowLogger()
+        Try
+            form.GetParameter().ServerEnable = True
+            StartServer(form)
+            Dim port As Integer = FreePort()
+            Answering(DialogResult.OK, Sub() form.EinstellungenServerToolStripMenuItem.PerformClick(),
+                      Sub(dlg)
+                          CType(dlg.Controls.Find("nudPort", True)(0), NumericUpDown).Value = port
+                          CType(dlg.Controls.Find("OK_Button", True)(0), Button).PerformClick()
+                      End Sub)
+            Assert.True(WaitFor(Function()
+                                    Dim server = CType(PrivateField(form, "m_Server"), TcpListener)
+                                    Return server IsNot Nothing AndAlso CType(server.LocalEndpoint, IPEndPoint).Port = port
+                                End Function))
+            Call New TcpClient("127.0.0.1", port).Close()
+        Finally
+            CallPrivate(form, "StoppServer")
+            CloseLogger(form)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub MoreThanTenUnknownRequestsInARowEndTheClient()
         Dim form = ShowLogger()
         Try

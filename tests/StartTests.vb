@@ -50,6 +50,14 @@ Public Class StartTests
             Finally
                 CloseLogger(form)
             End Try
+
+            ' A file without fileversion, as older ones are, loads as well.
+            Dim doc = Xml.Linq.XDocument.Load(file)
+            doc.Root.Attribute("fileversion").Remove()
+            doc.Save(file)
+            Dim parameter As New EinstellungParameter
+            Assert.Empty(Answering(DialogResult.OK, Sub() Assert.True(parameter.DeserializeXML(file, 1, 0))))
+            Assert.Equal("Musterfirma", parameter.Firma)
         Finally
             CloseLogger(first)
             IO.File.Delete(file)

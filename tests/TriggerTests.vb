@@ -22,12 +22,19 @@ Public Class TriggerTests
 
     <Fact>
     Public Sub XmlRoundTripGivesBackEverySetting()
+        ' Saved in one culture, loaded in one with a decimal comma.
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
         Dim t As New Trigger With {.EinAktiv = True, .EinVergleich = Trigger.Vergleich.Groesser, .EinVergleichswert = 10.5F, .EinVorlauf = 2,
                                    .AusAktiv = True, .AusVergleich = Trigger.Vergleich.KleinerGleich, .AusVergleichswert = -5, .AusNachlauf = 3}
         Dim parent As New Xml.Linq.XElement("Logzeile")
         t.SerializeXML(parent)
         Dim back As New Trigger
-        Assert.True(back.DeserializeXML(parent))
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.True(back.DeserializeXML(parent))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
         Assert.Equal({"True", "Groesser", "10.5", "2", "True", "KleinerGleich", "-5", "3"},
                      {back.EinAktiv.ToString(), back.EinVergleich.ToString(), back.EinVergleichswert.ToString(Globalization.CultureInfo.InvariantCulture), back.EinVorlauf.ToString(),
                       back.AusAktiv.ToString(), back.AusVergleich.ToString(), back.AusVergleichswert.ToString(), back.AusNachlauf.ToString()})

@@ -4,7 +4,8 @@ Public Class DialogDBOffset
     Public Property nOffset As Double = Nothing
 
     Private Sub DialogDBOffset_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' nOffset must lie within the control's 0 to 1000000 range, or this assignment throws.
+        ' nDB and nOffset must lie within the controls' 0 to 1000000 range, or this assignment throws.
+        nudDB.Value = nDB
         nudOffset.Value = nOffset
     End Sub
 

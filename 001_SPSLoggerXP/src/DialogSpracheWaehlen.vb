@@ -22,13 +22,16 @@ Public Class DialogSpracheWaehlen
     End Sub
 
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
-        ' Saves and warns only if the choice differs from the running UI language.
+        ' A choice that differs from the running UI language is saved and needs a restart.
         If RadioButton_DE.Checked And Not m_strCultureUI.Equals(DEUTSCH) Then
             MsgBox(My.Resources.Sprache_Neustart_Noetig)
             My.Settings.Sprache = DEUTSCH
         ElseIf RadioButton_EN.Checked And Not m_strCultureUI.Equals(ENGLISH) Then
             MsgBox(My.Resources.Sprache_Neustart_Noetig)
             My.Settings.Sprache = ENGLISH
+        ElseIf Not String.IsNullOrWhiteSpace(My.Settings.Sprache) Then
+            ' The running language was chosen again: a different choice stored before is undone.
+            My.Settings.Sprache = m_strCultureUI
         End If
 
         Me.DialogResult = Windows.Forms.DialogResult.OK

@@ -193,7 +193,7 @@ Public Class EinstellungParameter
             If xRoot IsNot Nothing Then
                 Dim xAttribute As XAttribute = xRoot.Attribute("anlage")
                 xAttribute = xRoot.Attribute("fileversion")
-                FileversionLoad = xAttribute
+                If xAttribute IsNot Nothing Then FileversionLoad = xAttribute
                 ' A file only one version newer loads without asking. With Fileversion 3, a file
                 ' at 4 loads silently and a file at 5 asks first.
                 If xAttribute IsNot Nothing AndAlso CInt(xAttribute) > Fileversion + 1 Then

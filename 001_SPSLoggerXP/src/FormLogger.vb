@@ -420,6 +420,9 @@ Public Class FormLogger
             ' dienst neu starten wenn Port geändert wurde oder ob er neu gestartet werden soll.
             If m_parameter.ServerPort <> old Then
                 StoppServer()
+                ' StartServer below refuses while the old accept loop runs, so a running server
+                ' starts again on the new port once that loop has ended.
+                If m_thread IsNot Nothing Then m_thread.ContinueWith(Sub() BeginInvoke(New Action(Sub() If m_parameter.ServerEnable Then StartServer())))
             End If
 
             If m_parameter.ServerEnable Then
@@ -1119,7 +1122,7 @@ Public Class FormLogger
         ' Logzeile bauen
         Dim strAnzeigeTimeOld As Date = Now
 
-        Dim cur = Cursors.WaitCursor
+        Me.Cursor = Cursors.WaitCursor
 
         Try
             If 0 <> m_LogsView.Count Then
@@ -1189,7 +1192,7 @@ Public Class FormLogger
         ' Runs even after an error in the block above, with whatever ranges were set by then.
         UpdateChart(True)
 
-        Dim def = Cursors.Default
+        Me.Cursor = Cursors.Default
     End Sub
     ''' <summary>
     ''' The chart height only grows, with 20 px margin, while the scroll size follows the requested
@@ -2015,7 +2018,7 @@ Public Class FormLogger
         saveFileDialog1.CheckPathExists = True
         Dim datumString As String = Date.Now.ToString("yyyyMMdd_HHmm")
         saveFileDialog1.FileName = IO.Path.GetFileNameWithoutExtension(m_ConfigFileName) & "_" & datumString
-        saveFileDialog1.InitialDirectory = IO.Path.GetDirectoryName(m_ConfigFileName)
+        If m_ConfigFileName <> "" Then saveFileDialog1.InitialDirectory = IO.Path.GetDirectoryName(m_ConfigFileName)
         saveFileDialog1.DefaultExt = "*.xml"
         saveFileDialog1.Filter = My.Resources.XML_Dateien_Filter
 
@@ -2179,7 +2182,7 @@ Public Class FormLogger
             If xmlMain IsNot Nothing Then
                 Dim anlage As XAttribute = xmlMain.Attribute("anlage")
                 Dim version As XAttribute = xmlMain.Attribute("fileversion")
-                FileversionLoad = CInt(version)
+                If version IsNot Nothing Then FileversionLoad = CInt(version)
 
                 If version IsNot Nothing Then
                     If CInt(version) > Fileversion + 1 Then

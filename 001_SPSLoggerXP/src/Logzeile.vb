@@ -545,10 +545,11 @@ Public Class Logzeile
         ' onlinewerte in die DB schreiben
         If Not String.IsNullOrWhiteSpace(m_adresse.OPC_Adresse) Then
             Try
-                Dim con = New ModelSPSCon1
-                Dim log As New T_Logger With {.Adresse = m_adresse.OPC_Adresse, .Datum = nowTime, .Wert = e.value}
-                con.T_Logger.Add(log)
-                con.SaveChanges()
+                Using con = New ModelSPSCon1
+                    Dim log As New T_Logger With {.Adresse = m_adresse.OPC_Adresse, .Datum = nowTime, .Wert = e.value}
+                    con.T_Logger.Add(log)
+                    con.SaveChanges()
+                End Using
             Catch ex As Exception
             End Try
         End If

@@ -169,6 +169,7 @@ Public Class OPCUAGruppeVisMeldungen
                 m_form.BeginInvoke(New Siemens.OpcUA.valueChanged(AddressOf OnDataChange), clientHandle, value)
             Else
                 ' aufruf vom User
+                If value.Value Is Nothing Then Throw New InvalidCastException("no value")
                 m_VisMeldungen.OnChangeByte(CType(clientHandle, String), CInt(value.Value))
             End If
         Catch ex As Exception

@@ -226,11 +226,11 @@ Public Class Trigger
                     ' On unknown text TryParse sets the field to 0 without failing. The condition
                     ' then never fires, and the method still returns True.
                     System.Enum.TryParse(Of Vergleich)(.<EinVergleich>.Value, m_EinVergleich)
-                    m_sEinWert = CType(.<EinVergleichswert>.Value, Single)
+                    m_sEinWert = Single.Parse(.<EinVergleichswert>.Value, Globalization.CultureInfo.InvariantCulture)
                     m_nEinVorlaufSek = CType(.<EinVorlauf>.Value, Integer)
                     m_bAusAktiv = CType(.<AusAktiv>.Value, Boolean)
                     System.Enum.TryParse(Of Vergleich)(.<AusVergleich>.Value, m_AusVergleich)
-                    m_sAusWert = CType(.<AusVergleichswert>.Value, Single)
+                    m_sAusWert = Single.Parse(.<AusVergleichswert>.Value, Globalization.CultureInfo.InvariantCulture)
                     m_nAusNachlaufSek = CType(.<AusNachlauf>.Value, Integer)
                 Catch ex As Exception
                     Return False

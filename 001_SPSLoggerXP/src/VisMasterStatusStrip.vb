@@ -299,7 +299,8 @@ Public Class VisMasterStatusStrip
     End Sub
 
     Public Sub CertificateEvent(validator As CertificateValidator, e As CertificateValidationEventArgs) Handles m_OPCClient.CertificateEvent
-        e.Accept = True
+        ' A certificate that the validator does not trust is refused.
+        e.Accept = False
     End Sub
 
     Private Sub Session_KeepAlive(clientSession As Session, e As KeepAliveEventArgs)

@@ -14,6 +14,10 @@ Public Class VisValue
     Public Property OPC_Kommastelle As Integer = 0
     Private m_Value As Opc.Ua.DataValue = Nothing
     Private m_Faktor As Integer = 1
+    ''' <summary>
+    ''' The value that the last ValueSingleChange carried, scaled or not as ChangeValue decided.
+    ''' </summary>
+    Private m_ValueSingle As Single = 0
     Private m_OPCGruppe As OPCUAGruppeVisValue = Nothing
     Private m_SPSGruppe As SPSGruppeVisValue = Nothing
 
@@ -65,6 +69,7 @@ Public Class VisValue
             ' The Single event carries the scaled value, while the Int event below carries the
             ' raw, unscaled integer.
             Dim ee As New ValueSingleChangeEvent(CSng(value.Value) / m_Faktor)
+            m_ValueSingle = ee.value
             RaiseEvent ValueSingleChange(Me, ee)
             Dim eee As New ValueIntChangeEvent(CInt(value.Value))
             RaiseEvent ValueIntChange(Me, eee)
@@ -78,6 +83,7 @@ Public Class VisValue
             ' Ansonsten ändern wir einfach den Wert der Variable
             ' und haben dazu auch einen Zugriff direkt aus der Variable
             RaiseEvent ValueIntChange(Me, New ValueIntChangeEvent(CInt(value.Value)))
+            m_ValueSingle = CSng(value.Value)
             RaiseEvent ValueSingleChange(Me, New ValueSingleChangeEvent(CSng(value.Value)))
         End If
         ' Raised after the typed events, with m_Value already replaced, so every getter returns
@@ -135,7 +141,7 @@ Public Class VisValue
         If m_Value Is Nothing Then
             Return 0
         Else
-            Return CSng(m_Value.Value) / m_Faktor
+            Return m_ValueSingle
         End If
     End Function
 
