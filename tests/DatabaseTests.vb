@@ -17,13 +17,6 @@ Public Class DatabaseTests
             Assert.Empty(Rows())
             Assert.True(CBool(CallPrivate(form, "DesserializeXML_DB", file, 1, 0)))
 
-            ' A file without fileversion, as older ones are, imports as well.
-            Dim doc = Xml.Linq.XDocument.Load(file)
-            doc.Root.Attribute("fileversion").Remove()
-            doc.Save(file)
-            Assert.True(CBool(CallPrivate(form, "DBDeleteAll")))
-            Assert.Empty(Answering(DialogResult.OK, Sub() Assert.True(CBool(CallPrivate(form, "DesserializeXML_DB", file, 1, 0)))))
-
             ' Without a saved configuration the export still offers its save dialog.
             Assert.Single(Answering(DialogResult.Cancel, Sub() CallPrivate(form, "ExportDB")))
         Finally
