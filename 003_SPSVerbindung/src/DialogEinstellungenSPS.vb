@@ -405,9 +405,9 @@ Public Class DialogEinstellungenSPS
                     Else
                         AddText(My.Resources.Ping_zu_Adresse & " " & p_strSPSIpAdress & " " & My.Resources.konnte_nicht_erreicht_werden, Color.Red)
                     End If
-                Catch ex As Exception
+                Catch ex As Exception When TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is NetworkInformation.PingException
                     ' Ping throws when no network is available. This is reported rather than
-                    ' treated as an unreachable address.
+                    ' treated as an unreachable address. Errors of the search itself are not caught here.
                     AddText(My.Resources.Es_ist_keine_Netzwerkverbindung_verfügbar, Color.Red)
                 End Try
 
