@@ -34,7 +34,7 @@ Public Class CMemory
     Public Sub AddAdress(ByRef adress As CValueSPS, ByVal obj As Object, ByVal callback As OnDataChangeDelegate)
         ' Finds the part with the smallest growth, where -1 means the address cannot join that
         ' part. Example: a part at byte 10 with length 4 and a word at byte 14 give growth 2.
-        Dim [of] As CMemoryPart = Nothing
+        Dim bestPart As CMemoryPart = Nothing
         Dim erg As Integer = -1
         ' The lock covers the search and creating or growing the part, which changes its byte
         ' and listener lists.
@@ -45,7 +45,7 @@ Public Class CMemory
                 ' best so far or no part has been found yet.
                 If rg <> -1 And (rg < erg Or erg = -1) Then
                     erg = rg
-                    [of] = mp
+                    bestPart = mp
                 End If
                 ' Growth 0 means the address already lies inside this part, so no other part can
                 ' do better.
@@ -58,7 +58,7 @@ Public Class CMemory
                 pa.AddNewValue(adress, obj, callback)
                 m_memoryList.Add(pa)
             Else
-                [of].AddNewValue(adress, obj, callback)
+                bestPart.AddNewValue(adress, obj, callback)
             End If
         End SyncLock
         m_client.SendDebug("Add adress: " + adress.ToString() + " (Objekt:" + obj.ToString() + ")")
@@ -284,9 +284,6 @@ Public Class CMemoryPart
     ''' </summary>
     ''' <remarks></remarks>
     Public Function Update() As Integer
-        ' The static is shared by all instances.
-        Static LastTime As Integer = 0
-
         Dim erg As Integer = 0
 
         ' A HashSet makes an item that covers several changed bytes fire only once per update.
@@ -396,12 +393,12 @@ Public Class CMemoryPart
         If adresse.GetArea() <> m_area Then Return False
         If adresse.GetDB <> m_DB Then Return False
 
-        ' en holds the first byte of the address and st the byte after its last.
-        Dim en As Integer = adresse.GetByte()
-        Dim st As Integer = en + adresse.GetLenght()
+        ' st holds the first byte of the address and en the byte after its last.
+        Dim st As Integer = adresse.GetByte()
+        Dim en As Integer = st + adresse.GetLenght()
 
         ' True only when the address lies entirely inside the part.
-        If en >= m_Byte And st <= (m_Byte + m_Lenght) Then Return True
+        If st >= m_Byte And en <= (m_Byte + m_Lenght) Then Return True
 
         Return False
     End Function
