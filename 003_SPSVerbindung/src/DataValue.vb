@@ -22,11 +22,11 @@ Public Class DataValue
         dataformat = Format.bit
     End Sub
     Public Sub SetByte(byte1 As Byte)
-        m_value = CByte(byte1)
+        m_value = byte1
         dataformat = Format.b8
     End Sub
     Public Sub SetSByte(byte1 As SByte)
-        m_value = CSByte(byte1)
+        m_value = byte1
         dataformat = Format.s8
     End Sub
     Public Sub SetSByte(byte1 As Byte)

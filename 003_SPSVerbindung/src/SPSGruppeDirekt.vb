@@ -14,7 +14,7 @@ Public Class SPSGruppeDirekt
     ''' <param name="ItemID">Addresse aus der gelesen werden soll</param>
     ''' <param name="format">Format in dem Value konvertiert werden soll</param>
     ''' <remarks>Wird eine größere Liste aus der SPS gelesen sollten Sie nicht die Methode ReadValue nutzen, sondern die komplette Liste einlesen über die Funktion ReadManyValue.</remarks>
-    Public Function ReadValue(ByVal ItemID As String, ByVal format As VerbindungAllgemein.DataValueV.Format) As Opc.Ua.DataValue
+    Public Shadows Function ReadValue(ByVal ItemID As String, ByVal format As VerbindungAllgemein.DataValueV.Format) As Opc.Ua.DataValue
         ' The address is parsed before any controller access, so a malformed ItemID never reaches
         ' ReadBytes.
         Dim SPSValue As New CValueSPS
@@ -24,14 +24,13 @@ Public Class SPSGruppeDirekt
             Return New Opc.Ua.DataValue
         End If
 
-        Dim antwort As New DataValue
         Dim result As New Opc.Ua.DataValue
-        Dim error_ As Integer = 0
+        Dim err As Integer = 0
         Try
             ' A nonzero return is a libnodave error code, which daveStrerror turns into text.
-            error_ = m_SPSClient.ReadBytes(SPSValue, result)
-            If error_ <> 0 Then
-                m_SPSClient.SendError("Error SPSGruppeDirekt ReadValue on Object " & SPSValue.ToString & ": " & daveStrerror(error_))
+            err = m_SPSClient.ReadBytes(SPSValue, result)
+            If err <> 0 Then
+                m_SPSClient.SendError("Error SPSGruppeDirekt ReadValue on Object " & SPSValue.ToString & ": " & daveStrerror(err))
                 result = Nothing
             End If
         Catch ex As Exception
@@ -53,25 +52,25 @@ Public Class SPSGruppeDirekt
     ''' <param name="format">Format des zu lesenden Bereichs</param>
     ''' <returns>Gelesene Bytes, Nothing bei einem Fehler</returns>
     Public Function ReadManyValue(ByVal ItemID As String, ByVal format As VerbindungAllgemein.DataValueV.Format) As Byte()
-        Dim contact As New CValueSPS
-        If contact.SetValueOPC(ItemID, format) = False Then
-            m_SPSClient.SendError(My.Resources.Resources.Fehler_in_Adresse & " " & ItemID & " (" & contact.GetLastError & ")")
+        Dim SPSValue As New CValueSPS
+        If SPSValue.SetValueOPC(ItemID, format) = False Then
+            m_SPSClient.SendError(My.Resources.Resources.Fehler_in_Adresse & " " & ItemID & " (" & SPSValue.GetLastError & ")")
             Return Nothing
         End If
 
         ' VB declares the upper bound here, so this allocates GetLenght + 1 bytes, e.g. 4 gives
         ' indices 0 to 4.
-        Dim result(contact.GetLenght) As Byte
-        Dim error_ As Integer = 0
+        Dim result(SPSValue.GetLenght) As Byte
+        Dim err As Integer = 0
         Try
-            error_ = m_SPSClient.ReadManyBytes(contact, result)
-            If error_ <> 0 Then
-                m_SPSClient.SendError("Error SPSGruppeDirekt ReadManyValue on Object " & contact.ToString & ": " & daveStrerror(error_))
+            err = m_SPSClient.ReadManyBytes(SPSValue, result)
+            If err <> 0 Then
+                m_SPSClient.SendError("Error SPSGruppeDirekt ReadManyValue on Object " & SPSValue.ToString & ": " & daveStrerror(err))
                 ' Every failure path returns Nothing, matching the documented return value.
                 Return Nothing
             End If
         Catch ex As Exception
-            m_SPSClient.SendError("Error SPSGruppeDirekt ReadManyValue on Object " & contact.ToString & ": " & ex.Message)
+            m_SPSClient.SendError("Error SPSGruppeDirekt ReadManyValue on Object " & SPSValue.ToString & ": " & ex.Message)
             Return Nothing
         End Try
 

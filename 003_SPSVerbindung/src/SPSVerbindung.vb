@@ -1,4 +1,3 @@
-Imports VerbindungAllgemein.CheckboxEx.MyGroupBox
 Imports System.Threading
 Imports System.Windows.Forms
 Imports VerbindungAllgemein
@@ -263,7 +262,6 @@ Public Class SPSClient
     End Function
 
     Public Function ReadManyBytes(ByVal adr As CValueSPS, ByRef buffer As Byte()) As Integer
-        Dim val As New DataValue
         Dim nAreaDB As Integer
         SyncLock m_SyncLock  ' Kritischer Abschnitt
             ' The caller's array is replaced by one of exactly GetLenght() bytes; a length of
@@ -281,7 +279,6 @@ Public Class SPSClient
     Public Function ReadManyBytes(ByVal area As Integer, ByVal DBnumber As Integer, ByVal start As Integer, _
                                   ByVal len As Integer, ByRef buffer As Byte()) As Integer
 
-        Dim val As New DataValue
         SyncLock m_SyncLock  ' Kritischer Abschnitt
             ' The buffer is always reallocated to len bytes, whatever the caller passed in.
             ReDim buffer(len - 1)
@@ -438,10 +435,7 @@ Public Class SPSClient
 
 
     Private Function OpenConnection() As Boolean
-        Dim strText As String = _
-            My.Resources.Interface_IF1_mit_Adresse & " " & m_spsEinstellungen.p_nMpiPC & ", " & _
-            My.Resources.Baudrate & " " & m_spsEinstellungen.GetMPISpeed()
-        strText = My.Resources.Verbindung_zur_SPS_mit_Adresse & " " & m_spsEinstellungen.p_nMpiSPS & ", " & _
+        Dim strText As String = My.Resources.Verbindung_zur_SPS_mit_Adresse & " " & m_spsEinstellungen.p_nMpiSPS & ", " & _
             My.Resources.Rack & " " & m_spsEinstellungen.p_nSPSRack & ", " & _
             My.Resources.Steckplatz & " " & m_spsEinstellungen.p_nSPSSlot & " " & My.Resources.herstellen
         SendMessage(strText)
@@ -474,8 +468,7 @@ Public Class SPSClient
     Function TextStringToByteArray(ByRef str As String) As Byte()
         ' Encoding.Default is the system ANSI code page, so the bytes depend on machine
         ' settings.
-        TextStringToByteArray = System.Text.Encoding.Default.GetBytes(str)
-        Return TextStringToByteArray
+        Return System.Text.Encoding.Default.GetBytes(str)
     End Function
 
     Public Event Intervall(ByVal Sender As Object, ByVal e As System.EventArgs)
