@@ -136,10 +136,10 @@ Namespace Global.VerbindungAllgemein
         ''' </summary>
         Public Function GetAreaCode() As Integer
             Select Case m_area
-                Case Area.Input : Return &H81
-                Case Area.Output : Return &H82
-                Case Area.Flags : Return &H83
-                Case Area.DB : Return &H84
+                Case Area.Input : Return libnodave.daveInputs
+                Case Area.Output : Return libnodave.daveOutputs
+                Case Area.Flags : Return libnodave.daveFlags
+                Case Area.DB : Return libnodave.daveDB
             End Select
             Return 0
         End Function

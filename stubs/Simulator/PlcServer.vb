@@ -5,9 +5,6 @@ Public Class PlcServer
     Inherits LineServer
 
     Private Const SIZE As Integer = 65536
-    Private Const ERR_REFUSED As Integer = -2
-    Private Const ERR_RANGE As Integer = 5
-    Private Const ERR_NOT_CONNECTED As Integer = -3
 
     Private ReadOnly m_memory As New Dictionary(Of String, Byte())
     Public ReadOnly Rack As Integer
@@ -22,20 +19,20 @@ Public Class PlcServer
     Protected Overrides Function Answer(ByVal p As String(), ByRef connected As Boolean) As String
         If p(0) = "CONNECT" Then
             connected = (CInt(p(1)) = Rack AndAlso CInt(p(2)) = Slot)
-            Return If(connected, "OK", "ERR " & ERR_REFUSED)
+            Return If(connected, "OK", "ERR " & libnodave.daveResRefused)
         ElseIf Not connected Then
-            Return "ERR " & ERR_NOT_CONNECTED
+            Return "ERR " & libnodave.daveResNotConnected
         ElseIf p(0) = "READ" Then
             Dim data As Byte() = GetBytes(CInt(p(1)), CInt(p(2)), CInt(p(3)), CInt(p(4)))
-            Return If(data Is Nothing, "ERR " & ERR_RANGE, "OK " & BitConverter.ToString(data).Replace("-", ""))
+            Return If(data Is Nothing, "ERR " & libnodave.daveResOutOfRange, "OK " & BitConverter.ToString(data).Replace("-", ""))
         ElseIf p(0) = "WRITE" Then
             Dim data(p(4).Length \ 2 - 1) As Byte
             For i As Integer = 0 To data.Length - 1
                 data(i) = Convert.ToByte(p(4).Substring(2 * i, 2), 16)
             Next
-            Return If(SetBytes(CInt(p(1)), CInt(p(2)), CInt(p(3)), data), "OK", "ERR " & ERR_RANGE)
+            Return If(SetBytes(CInt(p(1)), CInt(p(2)), CInt(p(3)), data), "OK", "ERR " & libnodave.daveResOutOfRange)
         End If
-        Return "ERR " & ERR_RANGE
+        Return "ERR " & libnodave.daveResOutOfRange
     End Function
 
     Private Function Memory(ByVal area As Integer, ByVal db As Integer) As Byte()
