@@ -248,10 +248,10 @@ Public Class CValueSPS
         End If
 
         If i <> -1 Then
-            Dim sing As String = adresse.Substring(i + 1)
+            Dim strBit As String = adresse.Substring(i + 1)
 
             If Not istString Then
-                If Integer.TryParse(sing, m_Bit) = False Then
+                If Integer.TryParse(strBit, m_Bit) = False Then
                     m_error = My.Resources.Ungueltige_Bit_Nummer
                     Return False
                 End If
