@@ -180,7 +180,6 @@ Public Class OPCUAClient
     ''' close.
     ''' </summary>
     Public Function Disconnect() As Integer
-        Dim status As Integer = 0
         Try
             ' Close waits at most 10000 ms, which is 10 seconds.
             m_Session.Close(10000)
@@ -189,7 +188,7 @@ Public Class OPCUAClient
             Return -1
         End Try
         m_Browser = Nothing
-        Return status
+        Return 0
     End Function
 
 
@@ -266,9 +265,9 @@ Public Class OPCUAClient
 
         Try
             'masake Collection für Multi Wite füllen
-            For Each nodeToWrute As Opc.Ua.NodeId In nodesToWrite
+            For Each nodeToWrite As Opc.Ua.NodeId In nodesToWrite
                 Dim WriteValue As New Opc.Ua.WriteValue()
-                WriteValue.NodeId = nodeToWrute
+                WriteValue.NodeId = nodeToWrite
                 WriteValue.AttributeId = Opc.Ua.Attributes.Value
                 Throw New Exception("Not implementet")
             Next
@@ -420,7 +419,7 @@ Public Class OPCUAGruppe
     Implements VerbindungAllgemein.IGruppe
     Protected m_form As System.Windows.Forms.Form
     Protected m_OPCUAClient As OPCUAClient
-    Protected m_Subscipition As Siemens.OpcUA.Subscription = Nothing
+    Protected m_Subscription As Siemens.OpcUA.Subscription = Nothing
     Protected m_Verbindung As String
     Sub New(ByVal OPCUAServer As OPCUAClient)
         m_OPCUAClient = OPCUAServer
@@ -429,7 +428,7 @@ Public Class OPCUAGruppe
                             Optional ByVal GroupDeadBand As Integer = 0) As Siemens.OpcUA.Subscription
         m_Verbindung = Verbindung
         m_form = Formular
-        Dim subscripton As New Siemens.OpcUA.Subscription
+        Dim gruppe As New Siemens.OpcUA.Subscription
         Try
             Dim subscription As New Opc.Ua.Client.Subscription(m_OPCUAClient.Session.DefaultSubscription)
 
@@ -446,24 +445,24 @@ Public Class OPCUAGruppe
             ' add the notification callback.
             AddHandler m_OPCUAClient.Session.Notification, AddressOf Session_Notification
 
-            subscripton.Session = m_OPCUAClient.Session
-            subscripton.innerSubscription = subscription
-            m_Subscipition = subscripton
+            gruppe.Session = m_OPCUAClient.Session
+            gruppe.innerSubscription = subscription
+            m_Subscription = gruppe
         Catch ex As Exception
             ' Errors are reported, not thrown. The returned subscription then has no inner
-            ' subscription, m_Subscipition stays Nothing, and AddItem throws "not initialized".
+            ' subscription, m_Subscription stays Nothing, and AddItem throws "not initialized".
             m_OPCUAClient.SendError(My.Resources.Resources.OPC_Gruppe_konnte_nicht_hinzugefuegt_werden + ": " + ex.Message)
         End Try
-        Return subscripton
+        Return gruppe
     End Function
     Public Sub RemoveGroup()
         Try
-            m_OPCUAClient.Session.RemoveSubscription(m_Subscipition.innerSubscription)
+            m_OPCUAClient.Session.RemoveSubscription(m_Subscription.innerSubscription)
         Catch ex As Exception
             Throw ex
         End Try
         RemoveHandler m_OPCUAClient.Session.Notification, AddressOf Session_Notification
-        m_Subscipition = Nothing
+        m_Subscription = Nothing
     End Sub
     Public Overridable Function AddItem(ByVal ItemID As String, ByVal objReference As Object) As Object
         ' By default, changes go to OnDataChange, which writes into the control passed as
@@ -471,7 +470,7 @@ Public Class OPCUAGruppe
         Return AddItem(ItemID, objReference, AddressOf OnDataChange)
     End Function
     Protected Function AddItem(ByVal ItemID As String, ByVal objReference As Object, ByVal callback As valueChanged) As Object
-        If m_Subscipition Is Nothing Then
+        If m_Subscription Is Nothing Then
             Throw New ApplicationException("OPC group not initialized")
         End If
         Dim monitoredItemServerHandle As Object = Nothing
@@ -479,7 +478,7 @@ Public Class OPCUAGruppe
             ' The string identifier is the Verbindung prefix joined directly to ItemID. For
             ' example, "A." and "B" give "A.B" in the namespace chosen by SetNamespace.
             Dim strItemID = (m_Verbindung + ItemID)
-            m_Subscipition.AddDataMonitoredItem(New Opc.Ua.NodeId(strItemID, m_OPCUAClient.NameSpaceIndex),
+            m_Subscription.AddDataMonitoredItem(New Opc.Ua.NodeId(strItemID, m_OPCUAClient.NameSpaceIndex),
                                        objReference,
                                        callback,
                                        100,
@@ -491,14 +490,14 @@ Public Class OPCUAGruppe
         Return monitoredItemServerHandle
     End Function
     Public Sub RemoveItem(ByVal monitoredItemServerHandle As Object)
-        If m_Subscipition Is Nothing Then
+        If m_Subscription Is Nothing Then
             Throw New ApplicationException("OPC group not initialized")
         End If
         If monitoredItemServerHandle Is Nothing Then
             Throw New ApplicationException("OPC group not initialized")
         End If
         Try
-            m_Subscipition.RemoveMonitoredItem(monitoredItemServerHandle)
+            m_Subscription.RemoveMonitoredItem(monitoredItemServerHandle)
         Catch ex As Exception
             m_OPCUAClient.SendError(My.Resources.Resources.OPC_Item_konnte_nicht_entfernt_werden + ": " + ex.Message)
         End Try
@@ -548,7 +547,6 @@ Public Class OPCUAGruppe
 
     Public Function WriteValue(ByVal ItemID As String, ByVal format As DataValueV.Format, ByVal value As Opc.Ua.DataValue) As Boolean Implements IGruppe.WriteValue
         Dim strItemID = m_Verbindung + ItemID
-        Dim node = New Opc.Ua.NodeId(strItemID, m_OPCUAClient.NameSpaceIndex)
         Dim diagnosticInfos As Opc.Ua.DiagnosticInfoCollection = Nothing
         Dim results As Opc.Ua.StatusCodeCollection = Nothing
 
@@ -582,7 +580,7 @@ Public Class OPCUAGruppe
 
         If (notificationMessage.NotificationData.Count = 0) Then Return
         ' Every group on the session gets every notification; only its own subscription counts.
-        If m_Subscipition Is Nothing OrElse e.Subscription IsNot m_Subscipition.innerSubscription Then Return
+        If m_Subscription Is Nothing OrElse e.Subscription IsNot m_Subscription.innerSubscription Then Return
 
         For Each notification As Opc.Ua.MonitoredItemNotification In notificationMessage.GetDataChanges(False)
             Dim item As Opc.Ua.Client.MonitoredItem = e.Subscription.FindItemByClientHandle(notification.ClientHandle)
