@@ -116,14 +116,12 @@ Namespace Opc.Ua.Client
         Public Property ReturnDiagnostics As DiagnosticsMasks
         Public ReadOnly Property DefaultSubscription As New Subscription
         Public ReadOnly Property Channel As SessionChannel
-        Public ReadOnly Property SessionName As String
 
         Public Sub New(ByVal channel As SessionChannel, ByVal configuration As ApplicationConfiguration, ByVal endpoint As ConfiguredEndpoint)
             Me.Channel = channel
         End Sub
 
         Public Sub Open(ByVal sessionName As String, ByVal identity As UserIdentity)
-            Me._SessionName = sessionName
             Channel.Request("HELLO " & Uri.EscapeDataString(sessionName))
             m_worker = New Threading.Thread(AddressOf Publish)
             m_worker.IsBackground = True

@@ -93,10 +93,6 @@ Namespace Opc.Ua
         Public Sub New(ByVal code As UInteger)
             Me.Code = code
         End Sub
-
-        Public Shared Function IsGood(ByVal code As StatusCode) As Boolean
-            Return code.Code = 0
-        End Function
     End Class
 
     Public Class StatusCodeCollection
@@ -104,7 +100,6 @@ Namespace Opc.Ua
     End Class
 
     Public Class ResponseHeader
-        Public Property Timestamp As DateTime = DateTime.UtcNow
     End Class
 
     Public Class ReadValueId
@@ -146,10 +141,6 @@ Namespace Opc.Ua
 
     Public NotInheritable Class Variables
         Public Shared ReadOnly Server_NamespaceArray As New NodeId(2255UI)
-    End Class
-
-    Public NotInheritable Class Objects
-        Public Shared ReadOnly ObjectsFolder As New NodeId(85UI)
     End Class
 
     Public NotInheritable Class ReferenceTypes
@@ -205,12 +196,10 @@ Namespace Opc.Ua
     End Class
 
     Public Class ConfiguredEndpoint
-        Public Property Description As EndpointDescription
         Public Property Configuration As EndpointConfiguration
         Public Property UpdateBeforeConnect As Boolean = False
 
         Public Sub New(ByVal collection As Object, ByVal description As EndpointDescription, ByVal configuration As EndpointConfiguration)
-            Me.Description = description
             Me.Configuration = configuration
         End Sub
 
