@@ -15,7 +15,7 @@ Public Class DatabaseTests
             Assert.True(CBool(CallPrivate(form, "SerializeXML_DB", file, 1)))
             Assert.True(CBool(CallPrivate(form, "DBDeleteAll")))
             Assert.Empty(Rows())
-            Assert.True(CBool(CallPrivate(form, "DesserializeXML_DB", file, 1, 0)))
+            Assert.True(CBool(CallPrivate(form, "DeserializeXML_DB", file, 1, 0)))
 
             ' Without a saved configuration the export still offers its save dialog.
             Assert.Single(Answering(DialogResult.Cancel, Sub() CallPrivate(form, "ExportDB")))

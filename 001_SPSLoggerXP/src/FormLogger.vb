@@ -77,8 +77,6 @@ Public Class FormLogger
     ''' </summary>
     Private m_bInit As Boolean = False
 
-    Private sizeOfUpdate As Long = 0
-
     ''' <summary>
     ''' The UI culture is set before InitializeComponent so localized resources load in the chosen
     ''' language. Any other setting keeps the system language.
@@ -100,7 +98,7 @@ Public Class FormLogger
         ' Fügen Sie Initialisierungen nach dem InitializeComponent()-Aufruf hinzu.
     End Sub
 
-    Private Sub LayoutLogger_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FormLogger_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Build uses m_dteMaxChart as the upper bound when it picks the first chart range, so it
         ' must be set before any configuration loads.
         m_dteMaxView = Now
@@ -143,7 +141,7 @@ Public Class FormLogger
     End Sub
 
 
-    Private Sub Hauptformular_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
+    Private Sub FormLogger_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         ' Without a file name set before the form is shown, the most recently used file is opened.
         If String.IsNullOrWhiteSpace(m_ConfigFileName) Then
             m_ConfigFileName = RecentFileCurrent()
@@ -189,7 +187,7 @@ Public Class FormLogger
     ''' Connection, trigger and server are switched off before the save question, so a cancelled
     ''' close keeps the form open with all three off.
     ''' </summary>
-    Private Sub Form1_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub FormLogger_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         VisMaster.AnlageEinAus(False, False)
         EndTrigger()
         StoppServer()
@@ -315,7 +313,7 @@ Public Class FormLogger
     ''' Handles the recording menu item. An armed trigger is ended while recording continues;
     ''' otherwise recording toggles.
     ''' </summary>
-    Private Sub OnlineStripMenuItem2_Click(sender As Object, e As EventArgs) Handles AufzeichnenToolStripMenuItem.Click
+    Private Sub AufzeichnenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AufzeichnenToolStripMenuItem.Click
         ' Aufzeichnung starten
         m_bTriggerBeiUnterbruch = False   ' Wenn von hand gestartet wurde, dann wird beim Unterbruch nicht die Aufzeichnung gestartet
 
@@ -332,7 +330,7 @@ Public Class FormLogger
     ''' When armed, recording and trigger both stop. Otherwise recording starts if needed, and the
     ''' trigger is armed only if recording really began.
     ''' </summary>
-    Private Sub AufzeichnenTriggerToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles AufzeichnenTriggerToolStripMenuItem.Click
+    Private Sub AufzeichnenTriggerToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AufzeichnenTriggerToolStripMenuItem.Click
         m_bTriggerBeiUnterbruch = False   ' Wenn von hand gestartet wurde, dann wird beim Unterbruch nicht die Aufzeichnung gestartet
 
         If m_bTriggerAngewaehlt Then
@@ -362,7 +360,7 @@ Public Class FormLogger
 
             ' aufzeichnung unterbrechen und am schluss wieder starten
             Dim bWarOnline As Boolean = m_bAufzeichnen
-            Dim bTriggerWarTContst As Boolean = m_bTriggerAngewaehlt
+            Dim bTriggerWarAngewaehlt As Boolean = m_bTriggerAngewaehlt
 
             AufzeichnungStop()
 
@@ -372,7 +370,7 @@ Public Class FormLogger
 
             If bWarOnline Then
                 AufzeichnungStart()
-                If bTriggerWarTContst Then
+                If bTriggerWarAngewaehlt Then
                     BeginTrigger()
                 End If
             End If
@@ -409,7 +407,7 @@ Public Class FormLogger
     ''' StartServer refuses to start while m_Server is still set, and m_Server is cleared only by
     ''' the accept loop.
     ''' </summary>
-    Private Sub EinstellungenServerToolStripMenuItem_Click_1(sender As Object, e As EventArgs) Handles EinstellungenServerToolStripMenuItem.Click
+    Private Sub EinstellungenServerToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles EinstellungenServerToolStripMenuItem.Click
 
         Dim frm As New DialogServer(m_parameter)
 
@@ -515,7 +513,6 @@ Public Class FormLogger
         End If
 
         If e.UpdateAvailable Then
-            sizeOfUpdate = e.UpdateSizeBytes
             ' A required update installs without asking; an optional one only after confirmation.
             If Not e.IsUpdateRequired Then
                 Dim dr As DialogResult = MessageBox.Show(
@@ -942,10 +939,10 @@ Public Class FormLogger
                     ' The cursor step is one thousandth of the visible span, for example a 1 h
                     ' view moves by 3.6 s. Leaving the view scrolls it by ten steps, which is 1 %
                     ' of the span.
-                    Dim dblSecondToAdd As Double = tspan.TotalMilliseconds * -0.001
-                    dte = dte.AddMilliseconds(dblSecondToAdd)
+                    Dim dblMillisecondsToAdd As Double = tspan.TotalMilliseconds * -0.001
+                    dte = dte.AddMilliseconds(dblMillisecondsToAdd)
                     If dte < m_dteMinView Then
-                        m_dteMaxView = m_dteMaxView.AddMilliseconds(dblSecondToAdd * 10)
+                        m_dteMaxView = m_dteMaxView.AddMilliseconds(dblMillisecondsToAdd * 10)
 
                         ' At the start of the data the view is pinned and the cursor is put on the
                         ' first record.
@@ -970,10 +967,10 @@ Public Class FormLogger
                     ' Höheres Log Cursor bestimmen
                     Dim dte As Date = m_LogsView(0).GetXCursor
                     Dim tspan As TimeSpan = m_dteMaxView - m_dteMinView
-                    Dim dblSecondToAdd As Double = tspan.TotalMilliseconds * 0.001
-                    dte = dte.AddMilliseconds(dblSecondToAdd)
+                    Dim dblMillisecondsToAdd As Double = tspan.TotalMilliseconds * 0.001
+                    dte = dte.AddMilliseconds(dblMillisecondsToAdd)
                     If dte > m_dteMaxView Then
-                        m_dteMaxView = m_dteMaxView.AddMilliseconds(dblSecondToAdd * 10)
+                        m_dteMaxView = m_dteMaxView.AddMilliseconds(dblMillisecondsToAdd * 10)
 
                         If m_dteMaxView > m_dteMaxDB Then
                             m_dteMaxView = m_dteMaxDB
@@ -1012,22 +1009,22 @@ Public Class FormLogger
 
         If Not m_bAufzeichnen Then
             If m_bOnline Then
-                Dim m_sps As SPSClient = VisMaster.GetSPSClient
-                Dim m_opc As OPCUAClient = VisMaster.GetOPCClient
+                Dim spsClient As SPSClient = VisMaster.GetSPSClient
+                Dim opcClient As OPCUAClient = VisMaster.GetOPCClient
 
                 ' A direct SPS client takes precedence when both clients exist. The SPS group
                 ' comes from OnAnlageOnStartSPS; the OPC group is created here again because
                 ' AufzeichnungStop releases it.
-                If m_sps IsNot Nothing Then
+                If spsClient IsNot Nothing Then
                     ' Items gesetzt?
                     For Each log As Logzeile In m_LogsView
                         log.AddSPSItem(m_GruppeSPS)
                     Next
 
                     m_bAufzeichnen = True
-                ElseIf m_opc IsNot Nothing Then
+                ElseIf opcClient IsNot Nothing Then
                     If m_GruppeOPC Is Nothing Then
-                        m_GruppeOPC = New OPCUAGruppeVisValue(m_opc)
+                        m_GruppeOPC = New OPCUAGruppeVisValue(opcClient)
                         m_GruppeOPC.Init("Logger", m_parameter.OPCConnection, Me, 100, 0)
                     End If
 
@@ -1120,13 +1117,13 @@ Public Class FormLogger
     ''' </summary>
     Private Sub Build()
         ' Logzeile bauen
-        Dim strAnzeigeTimeOld As Date = Now
+        Dim dteAnzeigeTimeOld As Date = Now
 
         Me.Cursor = Cursors.WaitCursor
 
         Try
             If 0 <> m_LogsView.Count Then
-                strAnzeigeTimeOld = m_LogsView(0).GetXCursor
+                dteAnzeigeTimeOld = m_LogsView(0).GetXCursor
             End If
 
             ' Reset
@@ -1155,14 +1152,14 @@ Public Class FormLogger
                 ' The chart is enlarged before Create so the new area fits.
                 ResizeChart(nPosition + m_LogsView(iLogsView).Hoehe)
                 nPosition = m_LogsView(iLogsView).Create(Chart1, nPosition, False)
-                m_LogsView(iLogsView).SetXCursorDate(strAnzeigeTimeOld)
+                m_LogsView(iLogsView).SetXCursorDate(dteAnzeigeTimeOld)
             Next
 
             If m_LogsView.Count > 0 Then
                 ResizeChart(nPosition + m_LogsView.Last.Hoehe)
                 m_LogsView.Last.Create(Chart1, nPosition, True)
                 ' start Date
-                m_LogsView.Last.SetXCursorDate(strAnzeigeTimeOld)
+                m_LogsView.Last.SetXCursorDate(dteAnzeigeTimeOld)
 
                 m_LogsView.Last.GetArea.AxisX.TitleFont = New System.Drawing.Font("Arial", 10)
                 m_LogsView.Last.GetArea.AxisX.TitleAlignment = StringAlignment.Far
@@ -1327,12 +1324,7 @@ Public Class FormLogger
     End Function
     Private Function DBGetCount() As Integer
         Try
-            Dim iCount As Integer = m_Context.T_Logger.Count
-            If iCount = 0 Then
-                Return 0
-            Else
-                Return iCount
-            End If
+            Return m_Context.T_Logger.Count
         Catch ex As Exception
             AddError("Error in LayoutLogger GetCount (" & ex.ToString + ")")
         End Try
@@ -1713,7 +1705,6 @@ Public Class FormLogger
         Try
 
             Dim ipAdresse As IPAddress = IPAddress.Any
-            Dim ipEndPunkt As New IPEndPoint(ipAdresse, intPort)
 
             m_Server = New TcpListener(ipAdresse, intPort)
 
@@ -2070,7 +2061,7 @@ Public Class FormLogger
             AddMessage(My.Resources.Daten_geloescht_Importieren_laeuft)
             Me.Cursor = Cursors.WaitCursor
             Dim intFileversionLoad As Integer
-            Dim bResult As Boolean = DesserializeXML_DB(openFileDialog1.FileName, 1, intFileversionLoad)
+            Dim bResult As Boolean = DeserializeXML_DB(openFileDialog1.FileName, 1, intFileversionLoad)
             Me.Cursor = Cursors.Default
             If bResult Then
                 AddMessage(My.Resources.Daten_erfolgreich_importiert & "! (" & DBGetCount() & " " & My.Resources.Werte & ")")
@@ -2165,7 +2156,7 @@ Public Class FormLogger
     ''' fetched. Only a file version above the expected one plus one asks for confirmation: with 1
     ''' expected, version 2 loads silently and 3 asks.
     ''' </summary>
-    Private Function DesserializeXML_DB(FileName As String, Fileversion As Integer, ByRef FileversionLoad As Integer) As Boolean
+    Private Function DeserializeXML_DB(FileName As String, Fileversion As Integer, ByRef FileversionLoad As Integer) As Boolean
         Dim bResult = True
 
         Try
@@ -2180,7 +2171,6 @@ Public Class FormLogger
 
             Dim xmlMain As XElement = xmlFile.Element("spslogm")
             If xmlMain IsNot Nothing Then
-                Dim anlage As XAttribute = xmlMain.Attribute("anlage")
                 Dim version As XAttribute = xmlMain.Attribute("fileversion")
                 If version IsNot Nothing Then FileversionLoad = CInt(version)
 
@@ -2205,7 +2195,7 @@ Public Class FormLogger
                 Dim xmlLogDB As XElement = xmlMain.Element("DB_Daten")
                 ' A file without DB_Daten counts as success with nothing imported.
                 If xmlLogDB IsNot Nothing Then
-                    bResult = DeserializeXML_T_Logger1(xmlLogDB)
+                    bResult = DeserializeXML_T_Logger(xmlLogDB)
                 End If
             End If
 
@@ -2221,7 +2211,7 @@ Public Class FormLogger
 
     ''' <summary>
     ''' Reads all rows into memory through a new context. The date format with milliseconds and the
-    ''' invariant-culture value must match DeserializeXML_T_Logger1. A missing value is written as
+    ''' invariant-culture value must match DeserializeXML_T_Logger. A missing value is written as
     ''' an empty string.
     ''' </summary>
     Private Function SerializeXML_T_Logger(parent As XElement) As Boolean
@@ -2250,7 +2240,7 @@ Public Class FormLogger
     ''' context. The initial parameter values only create the parameters. A row that fails to parse
     ''' or insert is skipped without a message, and the result stays True.
     ''' </summary>
-    Private Function DeserializeXML_T_Logger1(parent As XElement) As Boolean
+    Private Function DeserializeXML_T_Logger(parent As XElement) As Boolean
         Dim xmlMain As XElement = parent.Element("T_Logger")
         If xmlMain IsNot Nothing Then
             Try
