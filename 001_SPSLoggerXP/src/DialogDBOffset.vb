@@ -19,9 +19,9 @@ Public Class DialogDBOffset
     ''' becomes 13.0. Setting Value raises this event again, which then finds no fraction and stops.
     ''' </summary>
     Private Sub nudOffset_ValueChanged(sender As Object, e As EventArgs) Handles nudOffset.ValueChanged
-        Dim nFrac As Decimal = Math.Truncate(nudOffset.Value)
-        If (nudOffset.Value - nFrac) > 0.7 Then
-            nudOffset.Value = nFrac + 1
+        Dim nByte As Decimal = Math.Truncate(nudOffset.Value)
+        If (nudOffset.Value - nByte) > 0.7 Then
+            nudOffset.Value = nByte + 1
         End If
     End Sub
 
@@ -43,8 +43,8 @@ Public Class DialogDBOffset
     ''' </summary>
     Private Sub nudOffset_KeyPress(sender As Object, e As KeyPressEventArgs) Handles nudOffset.KeyPress
         If e.KeyChar = "."c Then
-            Dim [char] = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
-            e.KeyChar = CChar([char])
+            Dim strSeparator = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+            e.KeyChar = CChar(strSeparator)
         End If
     End Sub
 

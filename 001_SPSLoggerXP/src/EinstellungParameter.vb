@@ -62,12 +62,12 @@ Public Class EinstellungParameter
     Public Sub New()
         Firma = "Testversion"
         Key = "Gf8Q7k/aBy"
-        PLC_Protocol = 122
+        PLC_Protocol = libnodave.daveProtoISOTCP
         PLC_IPAdresse = "127.0.0.1"
         PLC_Port = 102
         PLC_MpiPC = 0
         PLC_MpiPLC = 2
-        PLC_MpiSpeed = 4
+        PLC_MpiSpeed = libnodave.daveSpeed1500k
         PLC_Rack = 0
         PLC_Slot = 2
         PLC_Timeout = 5000
@@ -191,8 +191,7 @@ Public Class EinstellungParameter
             Dim XDoc As XDocument = XDocument.Load(FileName)
             Dim xRoot As XElement = XDoc.Element("spslogm")
             If xRoot IsNot Nothing Then
-                Dim xAttribute As XAttribute = xRoot.Attribute("anlage")
-                xAttribute = xRoot.Attribute("fileversion")
+                Dim xAttribute As XAttribute = xRoot.Attribute("fileversion")
                 If xAttribute IsNot Nothing Then FileversionLoad = xAttribute
                 ' A file only one version newer loads without asking. With Fileversion 3, a file
                 ' at 4 loads silently and a file at 5 asks first.

@@ -849,9 +849,9 @@ Public Class Logzeile
     End Sub
     Function DeserializeXML(ByRef parent As XElement) As Boolean
         ' Loads only when exactly one Logzeile element has this ID.
-        Dim ellength = (From ele In parent.Elements("Logzeile") Where ele.@id = CStr(m_ID))
-        If ellength.Count = 1 Then
-            Dim el = ellength.First
+        Dim elements = (From ele In parent.Elements("Logzeile") Where ele.@id = CStr(m_ID))
+        If elements.Count = 1 Then
+            Dim el = elements.First
 
             ' If any of these fails, the method returns False. Fields assigned before the failing
             ' one keep their new values, and the trigger is not loaded. Symbol and Bezeichnung are

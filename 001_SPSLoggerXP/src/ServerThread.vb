@@ -72,7 +72,6 @@ Public Class ServerThread
                     Exit Do
                 End If
                 If (strMessage.IndexOf(GET_ITEMS) > -1) Then
-                    strReply = [ERROR]
                     strReply = m_form.GetServerMessage(False)
                     WriteBuffer = Encoding.UTF8.GetBytes(strReply)
                     myNetworkStream.Write(WriteBuffer, 0, WriteBuffer.Length)

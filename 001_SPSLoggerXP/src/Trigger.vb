@@ -105,7 +105,7 @@ Public Class Trigger
 
         ' Shallow copy: the clone also shares the event handlers attached to the original at the
         ' time of cloning.
-        Return CType(Me.MemberwiseClone(), Trigger)
+        Return Me.MemberwiseClone()
 
     End Function
 

@@ -320,7 +320,7 @@ Public Class VisMasterStatusStrip
                 End If
             End If
 
-            If (m_spsEinstellungen.p_bLivebit <> True) Or (m_bVerbindungUnterbrochen And True) = False Then
+            If (m_spsEinstellungen.p_bLivebit <> True) Or m_bVerbindungUnterbrochen = False Then
                 If (ToolStripProgressBar1.Value < 100) Then
                     ToolStripProgressBar1.Value += 10
                 Else
