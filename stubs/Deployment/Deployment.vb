@@ -4,12 +4,6 @@ Imports System.ComponentModel
 
 Namespace System.Deployment.Application
 
-    Public Enum DeploymentProgressState
-        DownloadingDeploymentInformation
-        DownloadingApplicationInformation
-        DownloadingApplicationFiles
-    End Enum
-
     Public Class DeploymentProgressChangedEventArgs
         Inherits ProgressChangedEventArgs
         Public Sub New(ByVal progressPercentage As Integer, ByVal userState As Object)
@@ -25,7 +19,6 @@ Namespace System.Deployment.Application
         Public ReadOnly Property UpdateAvailable As Boolean
         Public ReadOnly Property IsUpdateRequired As Boolean
         Public ReadOnly Property MinimumRequiredVersion As Version
-        Public ReadOnly Property UpdateSizeBytes As Long
     End Class
 
     Public Class InvalidDeploymentException
