@@ -152,19 +152,19 @@ Public Class OPCUAClient
     Public Function SetNamespace(ByVal NamespaceString As String) As Boolean
         Try
             ' Browse Namespcaes
-            Dim BrowseResults As New Opc.Ua.NodeIdCollection
+            Dim nodesToRead As New Opc.Ua.NodeIdCollection
             Dim results As Opc.Ua.DataValueCollection = Nothing
-            BrowseResults.Add(Opc.Ua.Variables.Server_NamespaceArray)
-            ReadValues(BrowseResults, results)
+            nodesToRead.Add(Opc.Ua.Variables.Server_NamespaceArray)
+            ReadValues(nodesToRead, results)
             If results.Count <> 1 Or TypeOf (results.ElementAt(0).Value) Is Opc.Ua.StringCollection Then
                 Throw New Exception("Reading namespace table returned unexptected result")
             End If
             ' Value is assigned without a cast, so this relies on the namespace array arriving as
             ' a string array.
-            Dim NamespaceTabel() As String = results.ElementAt(0).Value
+            Dim NamespaceTable() As String = results.ElementAt(0).Value
             Dim counter As Integer
-            For counter = 0 To NamespaceTabel.Count - 1
-                If NamespaceTabel.ElementAt(counter).Equals(NamespaceString) Then
+            For counter = 0 To NamespaceTable.Count - 1
+                If NamespaceTable.ElementAt(counter).Equals(NamespaceString) Then
                     m_NameSpaceIndex = counter
                     Return True
                 End If
@@ -284,7 +284,7 @@ Public Class OPCUAClient
                             Optional ByVal publishingInterval As Integer = 100,
                             Optional ByVal GroupDeadBand As Integer = 0) As Siemens.OpcUA.Subscription
 
-        Dim Groupe As New Siemens.OpcUA.Subscription
+        Dim gruppe As New Siemens.OpcUA.Subscription
         Try
             Dim subscription As New Opc.Ua.Client.Subscription(m_Session.DefaultSubscription)
 
@@ -304,15 +304,15 @@ Public Class OPCUAClient
             RemoveHandler m_Session.Notification, AddressOf Session_Notification
             AddHandler m_Session.Notification, AddressOf Session_Notification
 
-            Groupe.Session = m_Session
-            Groupe.innerSubscription = subscription
-            OPCGroupList.Add(Groupe)
+            gruppe.Session = m_Session
+            gruppe.innerSubscription = subscription
+            OPCGroupList.Add(gruppe)
 
         Catch ex As Exception
             Throw ex
         End Try
 
-        Return Groupe
+        Return gruppe
     End Function
 
     ''' <summary>
